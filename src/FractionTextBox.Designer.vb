@@ -1,0 +1,24 @@
+Partial Public Class FractionTextBox
+
+    Private components As System.ComponentModel.Container = Nothing
+
+    Private tip As System.Windows.Forms.ToolTip
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Обязательно для поддержки конструктора форм Windows Forms
+    Private Sub InitializeComponent()
+        Me.tip = New System.Windows.Forms.ToolTip
+        '
+        'FractionTextBox
+        '
+        Me.ResumeLayout()
+    End Sub
+End Class
