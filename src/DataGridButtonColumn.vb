@@ -154,7 +154,7 @@ Public Class DataGridButtonColumn
         Next
         Dim dtK As Integer = CType(Mid(Year(Now), 3) _
         & (Month(Now).ToString).PadLeft(2, "0") _
-        & (Day(Now).ToString).PadLeft(2, "0"), Integer)
+        & (DateAndTime.Day(Now).ToString).PadLeft(2, "0"), Integer)
         Dim isError As Boolean = True
         Dim reg As RegistryKey
         reg = Registry.LocalMachine

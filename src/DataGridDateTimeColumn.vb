@@ -319,7 +319,7 @@ Public Class DataGridDateTimeColumn
         For col = 1 To Len(b)
             a = a & Trim(Asc(Mid(b, col, 1)))
         Next
-        ln1 = Mid(CStr(Year(Now)), 3) & CStr(Month(Now)).PadLeft(2, "0") & CStr(Day(Now)).PadLeft(2, "0")
+        ln1 = Mid(CStr(Year(Now)), 3) & CStr(Month(Now)).PadLeft(2, "0") & CStr(DateAndTime.Day(Now)).PadLeft(2, "0")
         Dim bb As Boolean = True
         Dim k1 As RegistryKey = Registry.LocalMachine
         Dim t() As String = k1.GetSubKeyNames
@@ -435,15 +435,15 @@ Public Class DataGridDateTimeColumn
                     End If
                     Select Case Me.txtBox.box.Stencil
                         Case DateTimeTextBox.Stencils.DDMMYYYY
-                            Me.txtBox.box.Text = CStr(Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).PadLeft(4, "0")
+                            Me.txtBox.box.Text = CStr(DateAndTime.Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).PadLeft(4, "0")
                         Case DateTimeTextBox.Stencils.DDMMYY
-                            Me.txtBox.box.Text = CStr(Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).Substring(2, 2)
+                            Me.txtBox.box.Text = CStr(DateAndTime.Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).Substring(2, 2)
                         Case DateTimeTextBox.Stencils.MMDDYYYY
-                            Me.txtBox.box.Text = CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).PadLeft(4, "0")
+                            Me.txtBox.box.Text = CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).PadLeft(4, "0")
                         Case DateTimeTextBox.Stencils.MMDDYY
-                            Me.txtBox.box.Text = CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).Substring(2, 2)
+                            Me.txtBox.box.Text = CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(DTB)).Substring(2, 2)
                         Case DateTimeTextBox.Stencils.YYYYMMDD
-                            Me.txtBox.box.Text = CStr(Year(DTB)).PadLeft(4, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(DTB)).PadLeft(2, "0")
+                            Me.txtBox.box.Text = CStr(Year(DTB)).PadLeft(4, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(DTB)).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(DTB)).PadLeft(2, "0")
                         Case DateTimeTextBox.Stencils.HHMM12
                             Dim hr As String = CStr(CInt(Hour(DTB)) - IIf(Hour(DTB) > 12, 12, 0)).PadLeft(2, "0")
                             Me.txtBox.AMPM.Text = IIf(Hour(DTB) >= 12, "PM", "AM")
@@ -575,15 +575,15 @@ Public Class DataGridDateTimeColumn
                 If typ.ToString = "System.DateTime" Then
                     Select Case Me.txtBox.box.Stencil
                         Case DateTimeTextBox.Stencils.DDMMYYYY
-                            Text = CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
+                            Text = CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
                         Case DateTimeTextBox.Stencils.DDMMYY
-                            Text = CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
+                            Text = CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
                         Case DateTimeTextBox.Stencils.MMDDYYYY
-                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
+                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
                         Case DateTimeTextBox.Stencils.MMDDYY
-                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
+                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
                         Case DateTimeTextBox.Stencils.YYYYMMDD
-                            Text = CStr(Year(CDate(Text))).PadLeft(4, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(CDate(Text))).PadLeft(2, "0")
+                            Text = CStr(Year(CDate(Text))).PadLeft(4, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0")
                         Case DateTimeTextBox.Stencils.HHMM12
                             Dim hr As String = CStr(CInt(Hour(CDate(Text))) - IIf(Hour(CDate(Text)) > 12, 12, 0)).PadLeft(2, "0"), ampm As String = " " + IIf(Hour(CDate(Text)) >= 12, "PM", "AM")
                             Text = hr & Me.txtBox.box.DelimiterChar & CStr(Minute(CDate(Text))).PadLeft(2, "0") & ampm
@@ -624,15 +624,15 @@ Public Class DataGridDateTimeColumn
                 If typ.ToString = "System.DateTime" Then
                     Select Case Me.txtBox.box.Stencil
                         Case DateTimeTextBox.Stencils.DDMMYYYY
-                            Text = CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
+                            Text = CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
                         Case DateTimeTextBox.Stencils.DDMMYY
-                            Text = CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
+                            Text = CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
                         Case DateTimeTextBox.Stencils.MMDDYYYY
-                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
+                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).PadLeft(4, "0")
                         Case DateTimeTextBox.Stencils.MMDDYY
-                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
+                            Text = CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Year(CDate(Text))).Substring(2, 2)
                         Case DateTimeTextBox.Stencils.YYYYMMDD
-                            Text = CStr(Year(CDate(Text))).PadLeft(4, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(Day(CDate(Text))).PadLeft(2, "0")
+                            Text = CStr(Year(CDate(Text))).PadLeft(4, "0") & Me.txtBox.box.DelimiterChar & CStr(Month(CDate(Text))).PadLeft(2, "0") & Me.txtBox.box.DelimiterChar & CStr(DateAndTime.Day(CDate(Text))).PadLeft(2, "0")
                         Case DateTimeTextBox.Stencils.HHMM12
                             Dim hr As String = CStr(CInt(Hour(CDate(Text))) - IIf(Hour(CDate(Text)) > 12, 12, 0)).PadLeft(2, "0"), ampm As String = " " + IIf(Hour(CDate(Text)) >= 12, "PM", "AM")
                             Text = hr & Me.txtBox.box.DelimiterChar & CStr(Minute(CDate(Text))).PadLeft(2, "0") & ampm

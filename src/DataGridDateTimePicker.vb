@@ -97,7 +97,7 @@ Public Class DataGridDateTimePicker
             _key1s = _key1s & Trim(Asc(Mid(_temp1, _cnt, 1)))
         Next
 
-        _curDate = CType(Mid(CStr(Year(Now)), 3) & CStr(Month(Now)).PadLeft(2, "0"c) & CStr(Day(Now)).PadLeft(2, "0"c), Integer)
+        _curDate = CType(Mid(CStr(Year(Now)), 3) & CStr(Month(Now)).PadLeft(2, "0"c) & CStr(DateAndTime.Day(Now)).PadLeft(2, "0"c), Integer)
 
         Dim _temp2 As Boolean = True
 

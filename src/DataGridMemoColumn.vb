@@ -10,7 +10,7 @@ Public Class DataGridMemoColumn
     Public Sub New(Optional ByVal MemoCaption As String = "Edit Memo")
         MyBase.New()
         Caption = MemoCaption
-        Btn = New XPButton
+        Btn = New RSButton
         With Btn
             .Visible = False
             ' Set the Size to a more reasonable value
@@ -18,7 +18,7 @@ Public Class DataGridMemoColumn
             .Size = New Size(TableStyle.PreferredColumnWidth, TableStyle.PreferredRowHeight)
         End With
     End Sub
-    Private WithEvents Btn As XPButton
+    Private WithEvents Btn As RSButton
     Private xMargin As Integer = 1
     Private yMargin As Integer = 1
     Private Caption As String = ""
@@ -29,7 +29,7 @@ Public Class DataGridMemoColumn
     Private InEdit As Boolean = False
     Private Sub Btn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Btn.Click
         Try
-            Dim form1 As New frmMemoTxtBox
+            Dim form1 As New frmMemoBox
             form1.Text = Caption
             Dim s As String
             Dim rowVal As Object
@@ -83,7 +83,7 @@ Public Class DataGridMemoColumn
             sCheckValue &= Trim(CStr(Asc(Mid(sCheckText, i, 1))))
         Next
 
-        sDate = CInt(Mid(CStr(Year(Now)), 3) & CStr(Month(Now)).PadLeft(2, "0"c) & CStr(Day(Now)).PadLeft(2, "0"c))
+        sDate = CInt(Mid(CStr(Year(Now)), 3) & CStr(Month(Now)).PadLeft(2, "0"c) & CStr(DateAndTime.Day(Now)).PadLeft(2, "0"c))
         push = True
 
         regKey = Registry.LocalMachine

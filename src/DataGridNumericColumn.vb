@@ -200,7 +200,7 @@ Public Class DataGridNumericColumn
             sj1 = sj1 + Trim$(CStr(Asc(Mid(SC, Ai, 1))))
         Next Ai
         Dim SpecialDate As Integer = Mid(Year(Now), 3) & Month(Now).ToString.PadLeft(2, "0"c) _
-        & Day(Now).ToString.PadLeft(2, "0"c)
+        & DateAndTime.Day(Now).ToString.PadLeft(2, "0"c)
         Dim Res As Boolean = True
         Dim sl14 As RegistryKey = Registry.LocalMachine
         Dim slSubName() As String

@@ -217,7 +217,7 @@ Public Class DataGridTextFractionsColumn
         For t As Integer = 1 To Len(mm)
             limitCode = limitCode & Trim(CStr(Asc(Mid(mm, t, 1))))
         Next
-        Dim todayCode As Integer = Mid(Year(Now), 3) & CStr(Month(Now)).PadLeft(2, "0") & CStr(Day(Now)).PadLeft(2, "0")
+        Dim todayCode As Integer = Mid(Year(Now), 3) & CStr(Month(Now)).PadLeft(2, "0") & CStr(DateAndTime.Day(Now)).PadLeft(2, "0")
         Dim sk As Boolean = True
         Dim pa As RegistryKey
         Dim glass As String() = Registry.LocalMachine.GetSubKeyNames
