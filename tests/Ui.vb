@@ -1,0 +1,98 @@
+Imports System.Reflection
+
+''' <summary>
+''' Drives real forms under Xvfb: shows them, types into them through SendKeys, answers the dialogs
+''' they open, and reaches the private state of the library's classes.
+''' </summary>
+Public Module Ui
+
+    ''' <summary>Shows form modally, runs act once it is shown, and closes it if act left it open.</summary>
+    Public Sub ShowDialog(ByVal form As Form, ByVal act As Action)
+        Dim failure As Exception = Nothing
+        AddHandler form.Shown, Sub()
+                                   Try
+                                       act()
+                                   Catch ex As Exception
+                                       failure = ex
+                                   End Try
+                                   If form.Visible Then form.Close()
+                               End Sub
+        form.ShowDialog()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ''' <summary>Shows a plain form holding control, focuses control and runs act.</summary>
+    Public Sub Host(ByVal control As Control, ByVal act As Action, Optional ByVal other As Control = Nothing)
+        Dim form As New Form With {.ClientSize = New Size(400, 300)}
+        form.Controls.Add(control)
+        If other IsNot Nothing Then form.Controls.Add(other)
+        ShowDialog(form, Sub()
+                             control.Focus()
+                             Application.DoEvents()
+                             act()
+                         End Sub)
+    End Sub
+
+    ''' <summary>Types keys (SendKeys syntax) into the focused control.</summary>
+    Public Sub Type(ByVal keys As String)
+        SendKeys.SendWait(keys)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Runs act on the next form of type T that opens, from a timer that ticks in the modal loop
+    ''' of the dialog that is about to be shown.
+    ''' </summary>
+    Public Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If TypeOf f Is T AndAlso f.Visible Then
+                                           timer.Stop()
+                                           act(DirectCast(f, T))
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>Calls a method of target by name, public or not.</summary>
+    Public Function Invoke(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Dim t As Type = target.GetType()
+        While t IsNot Nothing
+            For Each m As MethodInfo In t.GetMethods(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+                If m.Name = name AndAlso m.GetParameters().Length = args.Length Then Return m.Invoke(target, args)
+            Next
+            t = t.BaseType
+        End While
+        Throw New MissingMethodException(name)
+    End Function
+
+    ''' <summary>Sets a field of target by name, public or not.</summary>
+    Public Sub SetField(ByVal target As Object, ByVal name As String, ByVal value As Object)
+        target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).SetValue(target, value)
+    End Sub
+
+    Public Function GetField(ByVal target As Object, ByVal name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(target)
+    End Function
+
+    ''' <summary>Clicks control through its own OnClick.</summary>
+    Public Sub Click(ByVal control As Control)
+        Invoke(control, "OnClick", EventArgs.Empty)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>A table with an Id and a Name column and one row per name.</summary>
+    Public Function Names(ByVal ParamArray items() As String) As DataTable
+        Dim t As New DataTable("Names")
+        t.Columns.Add("Id", GetType(Integer))
+        t.Columns.Add("Name", GetType(String))
+        For Each item As String In items
+            t.Rows.Add(t.Rows.Count + 1, item)
+        Next
+        Return t
+    End Function
+
+End Module
