@@ -557,7 +557,7 @@ Public Class DataGridDateTimeColumn
         Dim Text As String
         Try
             Text = Me.GetText(GetColumnValueAtRow(Source, RowNum))
-            If Not Text = "" Then
+            If Not Text = "" And Not Text = NullText Then
                 Try
                     DataSourceType = Replace(Me.DataGridTableStyle.DataGrid.DataSource.GetType.ToString, "System.Data.", "")
                 Catch err As FormatException
@@ -602,11 +602,11 @@ Public Class DataGridDateTimeColumn
         Me.PaintText(g, Bounds, Text, AlignToRight)
     End Sub
 
-    Protected Overloads Sub Paint(ByVal g As Graphics, ByVal Bounds As Rectangle, ByVal Source As CurrencyManager, ByVal RowNum As Integer, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
+    Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal Bounds As Rectangle, ByVal Source As CurrencyManager, ByVal RowNum As Integer, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
         Dim Text As String
         Try
             Text = Me.GetText(GetColumnValueAtRow(Source, RowNum))
-            If Not Text = "" Then
+            If Not Text = "" And Not Text = NullText Then
                 Try
                     DataSourceType = Replace(Me.DataGridTableStyle.DataGrid.DataSource.GetType.ToString, "System.Data.", "")
                 Catch err As FormatException

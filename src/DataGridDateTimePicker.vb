@@ -327,7 +327,7 @@ Public Class DataGridDateTimePicker
         Try
 
             _str = GetText(GetColumnValueAtRow(Source, RowNum))
-            If Not _str = "" Then
+            If Not _str = "" And Not _str = NullText Then
                 _str = Format(CDate(_str), picker.CustomFormat)
             End If
 
@@ -341,7 +341,7 @@ Public Class DataGridDateTimePicker
         Try
 
             _str = GetText(GetColumnValueAtRow(Source, RowNum))
-            If Not _str = "" Then
+            If Not _str = "" And Not _str = NullText Then
                 _str = Format(CDate(_str), picker.CustomFormat)
             End If
 
@@ -350,13 +350,13 @@ Public Class DataGridDateTimePicker
         PaintText(g, Bounds, _str, AlignToRight)
     End Sub
 
-    Protected Overloads Sub Paint(ByVal g As System.Drawing.Graphics, ByVal Bounds As System.Drawing.Rectangle, ByVal Source As System.Windows.Forms.CurrencyManager, ByVal RowNum As Integer, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
+    Protected Overloads Overrides Sub Paint(ByVal g As System.Drawing.Graphics, ByVal Bounds As System.Drawing.Rectangle, ByVal Source As System.Windows.Forms.CurrencyManager, ByVal RowNum As Integer, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
 
         Dim _str As String
         Try
 
             _str = GetText(GetColumnValueAtRow(Source, RowNum))
-            If Not _str = "" Then
+            If Not _str = "" And Not _str = NullText Then
                 _str = Format(CDate(_str), picker.CustomFormat)
             End If
 

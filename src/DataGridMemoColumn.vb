@@ -362,7 +362,7 @@ Protected Overrides Sub Paint(ByVal g As Graphics, ByVal Bounds As Rectangle, By
   End Try
   PaintText(g, Bounds, Text, AlignToRight)
 End Sub
-Protected Overloads Sub Paint(ByVal g As Graphics, ByVal Bounds As Rectangle, ByVal _
+Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal Bounds As Rectangle, ByVal _
       Source As CurrencyManager, ByVal RowNum As Integer, _
       ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
   Dim Text As String

@@ -477,7 +477,7 @@ ll:
     ''' <summary> 
     ''' Paint the text, called from the other Paint. 
     ''' </summary> 
-    Protected Overloads Sub Paint(ByVal g As Graphics, _
+    Protected Overloads Overrides Sub Paint(ByVal g As Graphics, _
         ByVal Bounds As Rectangle, ByVal Source As CurrencyManager, _
         ByVal RowNum As Integer, ByVal BackBrush As Brush, _
         ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
