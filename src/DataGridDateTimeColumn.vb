@@ -534,12 +534,11 @@ Public Class DataGridDateTimeColumn
     Protected Overrides Function GetPreferredHeight(ByVal g As Graphics, ByVal Value As Object) As Integer
         Dim srt As String, nom1 As Integer = 0, nom2 As Integer = 0
         srt = GetText(Value)
-        Do
-            Do While nom1 <> -1
-                nom1 = srt.IndexOf("r\n", nom1 + 1)
-                nom2 += 1
-            Loop
+        Do While nom1 <> -1
+            nom1 = srt.IndexOf(vbCrLf, Math.Min(nom1 + 1, srt.Length))
+            nom2 += 1
         Loop
+        Return Me.DataGridTableStyle.DataGrid.Font.Height * nom2 + Me.yMargin
     End Function
 
     Protected Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal Value As Object) As Size

@@ -372,6 +372,7 @@ Here:
             index = s.IndexOf("r\n", (index + 1))
             count += 1
         Loop
+        Return DataGridTableStyle.DataGrid.Font.Height * count + yMargin
     End Function
     Protected Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal Value As Object) As Size
         Dim Size As Size = Size.Ceiling(g.MeasureString(GetText(Value), DataGridTableStyle.DataGrid.Font))
