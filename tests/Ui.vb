@@ -27,10 +27,20 @@ Public Module Ui
         form.Controls.Add(control)
         If other IsNot Nothing Then form.Controls.Add(other)
         ShowDialog(form, Sub()
+                             Activate(form)
                              control.Focus()
                              Application.DoEvents()
                              act()
                          End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Gives form the X input focus, which makes it the active window that SendKeys types into;
+    ''' Xvfb runs no window manager to do that.
+    ''' </summary>
+    Public Sub Activate(ByVal form As Form)
+        Process.Start("xdotool", "windowfocus --sync " & form.Handle.ToString()).WaitForExit()
+        Application.DoEvents()
     End Sub
 
     ''' <summary>Types keys (SendKeys syntax) into the focused control.</summary>

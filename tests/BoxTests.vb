@@ -1,0 +1,154 @@
+Imports Stencils = DrareRen.DataGridColumns.DateTimeTextBox.Stencils
+
+''' <summary>
+''' Types into NumericBox, DateTimeBox and FractionBox on a real form, the way a user does.
+''' </summary>
+Public Class BoxTests
+
+    ''' <summary>The tooltip that the box shows for its last refused key or value.</summary>
+    Private Shared Function TipOf(ByVal box As TextBox) As String
+        Return DirectCast(Ui.GetField(box, "tip"), ToolTip).GetToolTip(box)
+    End Function
+
+    ''' <summary>Hosts box beside a second text box, which takes the focus on Leave.</summary>
+    Private Shared Sub WithLeave(ByVal box As Control, ByVal act As Action(Of Action))
+        Dim other As New TextBox With {.Location = New Point(0, 100)}
+        Ui.Host(box, Sub() act(Sub()
+                                   other.Focus()
+                                   Application.DoEvents()
+                               End Sub), other)
+    End Sub
+
+    <Fact>
+    Public Sub NumericBoxTakesDigitsAndOneDelimiter()
+        Dim n As New NumericBox With {.Size = New Size(120, 20)}
+        Ui.Host(n, Sub()
+                       Ui.Type("12a")
+                       Assert.Equal("12", n.box.Text)
+                       Assert.Equal("Please enter numbers and '.' only", TipOf(n.box))
+                       Ui.Type(".5.3")
+                       Assert.Equal("12.53", n.box.Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NumericBoxRules()
+        Dim n As New NumericBox With {.Size = New Size(120, 20)}
+        n.box.IntegerOnly = True
+        n.box.PositiveOnly = True
+        Ui.Host(n, Sub()
+                       Ui.Type("7.")
+                       Assert.Equal("Please enter an integer value only", TipOf(n.box))
+                       Ui.Type("{HOME}-")
+                       Assert.Equal("Please enter a positive value only", TipOf(n.box))
+                       Assert.Equal("7", n.box.Text)
+                   End Sub)
+        n = New NumericBox With {.Size = New Size(120, 20)}
+        n.box.DecimalLength = 2
+        Ui.Host(n, Sub()
+                       Ui.Type("-3.1415")
+                       Assert.Equal("-3.14", n.box.Text)
+                       Assert.Equal("Please enter 2 digits after dot only", TipOf(n.box))
+                   End Sub)
+        n = New NumericBox With {.Size = New Size(120, 20)}
+        n.box.MinValue = 10
+        n.box.MaxValue = 100
+        WithLeave(n, Sub(leave)
+                         Ui.Type("150")
+                         Assert.Equal("15", n.box.Text)
+                         Assert.Equal("Max value is 100", TipOf(n.box))
+                         Ui.Type("{END}{BACKSPACE}{BACKSPACE}5")
+                         Assert.Equal("5", n.box.Text)
+                         leave()
+                         Assert.Equal("", n.box.Text)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DateTimeBoxAddsDelimitersAsTyped()
+        Dim d As New DateTimeBox With {.Size = New Size(120, 20)}
+        d.box.Stencil = Stencils.DDMMYYYY
+        d.box.DelimiterChar = "."
+        Ui.Host(d, Sub()
+                       Ui.Type("07032026")
+                       Assert.Equal("07.03.2026", d.box.Text)
+                       Ui.Type("1")
+                       Assert.Equal("07.03.2026", d.box.Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DateTimeBoxPadsSplitsAndRefuses()
+        Dim d As New DateTimeBox With {.Size = New Size(120, 20)}
+        d.box.Stencil = Stencils.DDMMYYYY
+        WithLeave(d, Sub(leave)
+                         Ui.Type("75")
+                         Assert.Equal("07/5", d.box.Text)
+                         Ui.Type("x")
+                         Assert.Equal("Please enter numbers and '/' only", TipOf(d.box))
+                         leave()
+                         Assert.Equal("", d.box.Text)
+                     End Sub)
+        d = New DateTimeBox With {.Size = New Size(120, 20)}
+        d.box.Stencil = Stencils.MMDDYYYY
+        Ui.Host(d, Sub()
+                       Ui.Type("2")
+                       Assert.Equal("02/", d.box.Text)
+                       Ui.Type("30")
+                       Assert.Equal("02/30", d.box.Text)
+                       Assert.Equal("Make sure this month has that day", TipOf(d.box))
+                   End Sub)
+        d = New DateTimeBox With {.Size = New Size(120, 20)}
+        d.box.Stencil = Stencils.HHMM24
+        d.box.DelimiterChar = ":"
+        WithLeave(d, Sub(leave)
+                         Ui.Type("25")
+                         Assert.Equal("02:5", d.box.Text)
+                         d.box.Text = "30:15"
+                         Assert.Equal("Not more than 24!", TipOf(d.box))
+                         leave()
+                         Assert.Equal("", d.box.Text)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DateTimeBoxTogglesAmPmForTwelveHourStencils()
+        Dim d As New DateTimeBox With {.Size = New Size(120, 20)}
+        d.box.Stencil = Stencils.HHMMSS12
+        d.box.DelimiterChar = ":"
+        Ui.Host(d, Sub()
+                       Assert.True(d.AMPM.Visible)
+                       Ui.Type("0930p")
+                       Assert.Equal("09:30:", d.box.Text)
+                       Assert.Equal("PM", d.AMPM.Text)
+                       Ui.Click(d.AMPM)
+                       Assert.Equal("AM", d.AMPM.Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FractionBoxTakesEachKindAndAddsDelimiters()
+        Dim f As New FractionBox With {.Size = New Size(120, 20)}
+        f.box.FractionsCode = New Object(5, 2) {{"N", 2, Nothing}, {"L", 3, Nothing}, {"A", 2, Nothing}, {Nothing, Nothing, Nothing}, {Nothing, Nothing, Nothing}, {Nothing, Nothing, Nothing}}
+        WithLeave(f, Sub(leave)
+                         Ui.Type("1x")
+                         Assert.Equal("Please enter numbers and '/' only", TipOf(f.box))
+                         Ui.Type("2ab3c9z")
+                         Assert.Equal("12/abc/9z", f.box.Text)
+                         leave()
+                         Assert.Equal("12/abc/9z", f.box.Text)
+                         f.box.Focus()
+                         f.box.Text = "12/a1c/9z"
+                         Assert.Equal("Please enter letters and '/' only! 2nd fraction", TipOf(f.box))
+                         leave()
+                         Assert.Equal("12/abc/9z", f.box.Text)
+                         f.box.Focus()
+                         f.box.SelectAll()
+                         Ui.Type("34d")
+                         Assert.Equal("34/d", f.box.Text)
+                         leave()
+                         Assert.Equal("12/abc/9z", f.box.Text)
+                     End Sub)
+    End Sub
+
+End Class
