@@ -151,4 +151,32 @@ Public Class BoxTests
                      End Sub)
     End Sub
 
+    <Fact>
+    Public Sub KeysInABoxHostedInAGridMoveTheGridCell()
+        ' Each key, the cell it starts from (row, column) and the cell the grid moves to.
+        Dim cases As Object()() = {New Object() {"{DOWN}", 10, 1, 11, 1}, New Object() {"{UP}", 10, 1, 9, 1},
+                                   New Object() {"{END}{END}", 10, 0, 10, 2}, New Object() {"{HOME}{HOME}", 10, 2, 10, 0},
+                                   New Object() {"{ENTER}", 10, 2, 11, 2}}
+        For Each make As Func(Of Control) In New Func(Of Control)() {Function() New NumericBox(), Function() New DateTimeBox(), Function() New FractionBox()}
+            For Each c As Object() In cases
+                Dim t As New DataTable("T")
+                t.Columns.Add("A") : t.Columns.Add("B") : t.Columns.Add("C")
+                For i As Integer = 1 To 30 : t.Rows.Add("a", "b", "c") : Next
+                Dim grid As New DataGrid With {.Size = New Size(380, 250), .DataSource = t}
+                Dim box As Control = make()
+                box.SetBounds(100, 100, 80, 20)
+                grid.Controls.Add(box)
+                Ui.Host(grid, Sub()
+                                  grid.CurrentCell = New DataGridCell(CInt(c(1)), CInt(c(2)))
+                                  box.Controls(0).Focus()
+                                  Application.DoEvents()
+                                  Ui.Type(CStr(c(0)))
+                                  grid.Focus()
+                                  Application.DoEvents()
+                                  Assert.Equal(New DataGridCell(CInt(c(3)), CInt(c(4))), grid.CurrentCell)
+                              End Sub)
+            Next
+        Next
+    End Sub
+
 End Class
