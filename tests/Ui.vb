@@ -50,19 +50,17 @@ Public Module Ui
     End Sub
 
     ''' <summary>
-    ''' Runs act on the next form of type T that opens, from a timer that ticks in the modal loop
-    ''' of the dialog that is about to be shown.
+    ''' Runs act on the next form of type T that opens on top of the others, from a timer that
+    ''' ticks in the modal loop of the dialog that is about to be shown.
     ''' </summary>
     Public Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If TypeOf f Is T AndAlso f.Visible Then
-                                           timer.Stop()
-                                           act(DirectCast(f, T))
-                                           Exit For
-                                       End If
-                                   Next
+                                   Dim newest As Form = Application.OpenForms(Application.OpenForms.Count - 1)
+                                   If TypeOf newest Is T AndAlso newest.Visible Then
+                                       timer.Stop()
+                                       act(DirectCast(newest, T))
+                                   End If
                                End Sub
         timer.Start()
     End Sub
