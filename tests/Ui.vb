@@ -6,6 +6,9 @@ Imports System.Reflection
 ''' </summary>
 Public Module Ui
 
+    ''' <summary>What failed in a dialog answered by WhenShown; ShowDialog throws it.</summary>
+    Private Failure As Exception
+
     ''' <summary>Shows form modally, runs act once it is shown, and closes it if act left it open.</summary>
     Public Sub ShowDialog(ByVal form As Form, ByVal act As Action)
         Dim failure As Exception = Nothing
@@ -18,6 +21,8 @@ Public Module Ui
                                    If form.Visible Then form.Close()
                                End Sub
         form.ShowDialog()
+        If failure Is Nothing Then failure = Ui.Failure
+        Ui.Failure = Nothing
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
@@ -39,7 +44,7 @@ Public Module Ui
     ''' Xvfb runs no window manager to do that.
     ''' </summary>
     Public Sub Activate(ByVal form As Form)
-        Process.Start("xdotool", "windowfocus --sync " & form.Handle.ToString()).WaitForExit()
+        Process.Start("/usr/bin/xdotool", "windowfocus --sync " & form.Handle.ToString()).WaitForExit()
         Application.DoEvents()
     End Sub
 
@@ -59,7 +64,14 @@ Public Module Ui
                                    Dim newest As Form = Application.OpenForms(Application.OpenForms.Count - 1)
                                    If TypeOf newest Is T AndAlso newest.Visible Then
                                        timer.Stop()
-                                       act(DirectCast(newest, T))
+                                       Try
+                                           ' Mono closes a dialog only while it is the active form.
+                                           Activate(newest)
+                                           act(DirectCast(newest, T))
+                                       Catch ex As Exception
+                                           Failure = ex
+                                           newest.Close()
+                                       End Try
                                    End If
                                End Sub
         timer.Start()

@@ -1,0 +1,105 @@
+''' <summary>
+''' DataGridComboBox: type-ahead completion and the Insert pick list. Mono's DataGrid keeps the key
+''' presses of its child controls while none of its own cells is edited, so typing is tried on a
+''' form, and Insert reaches the box in a grid through the box's own KeyDown.
+''' </summary>
+Public Class ComboBoxTests
+
+    Private Shared Sub Fill(ByVal combo As DataGridComboBox)
+        Dim cities As DataTable = Names("Amsterdam", "Berlin", "Bern", "Lisbon")
+        cities.Columns.Add("CountryId", GetType(Integer))
+        combo.DataSource = cities
+        combo.DisplayMember = "Name"
+        combo.ValueMember = "Id"
+    End Sub
+
+    ''' <summary>Hosts a combo box listing cities in a grid bound to a DataSet of countries.</summary>
+    Private Shared Sub InGrid(ByVal combo As DataGridComboBox, ByVal act As Action(Of DataGrid))
+        Dim countries As New DataSet
+        countries.Tables.Add(Names("Netherlands", "Germany", "Portugal"))
+        Dim grid As New DataGrid With {.Size = New Size(380, 250), .DataSource = countries, .DataMember = "Names"}
+        Fill(combo)
+        combo.SetBounds(200, 0, 150, 20)
+        grid.Controls.Add(combo)
+        Ui.Host(grid, Sub()
+                          combo.Focus()
+                          Application.DoEvents()
+                          act(grid)
+                      End Sub)
+    End Sub
+
+    Private Shared Sub PressInsert(ByVal combo As DataGridComboBox)
+        Ui.Invoke(combo, "OnKeyDown", New KeyEventArgs(Keys.Insert))
+    End Sub
+
+    <Fact>
+    Public Sub TypingCompletesToTheFirstMatchingEntry()
+        Dim combo As New DataGridComboBox
+        Fill(combo)
+        Ui.Host(combo, Sub()
+                          Ui.Type("be")
+                          Assert.Equal("Berlin", combo.Text)
+                          Assert.Equal(2, combo.SelectionStart)
+                          Ui.Type("x")
+                          Assert.Equal("Berlin", combo.Text)
+                          Assert.Equal(2, combo.SelectionStart)
+                      End Sub)
+        combo = New DataGridComboBox With {.CaseSensitiveSearch = True}
+        Fill(combo)
+        Ui.Host(combo, Sub()
+                          Ui.Type("b")
+                          Assert.Equal("", combo.Text)
+                          Ui.Type("Bern")
+                          Assert.Equal("Bern", combo.Text)
+                      End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub InsertOpensThePickListAtTheCurrentEntry()
+        Dim combo As New DataGridComboBox
+        InGrid(combo, Sub(grid)
+                          combo.Text = "Bern"
+                          Ui.WhenShown(Of frmDG)(Sub(f)
+                                                     Assert.Equal(2, f.DataGrid1.CurrentRowIndex)
+                                                     f.DataGrid1.CurrentRowIndex = 3
+                                                     Ui.Click(f.btnOk)
+                                                 End Sub)
+                          PressInsert(combo)
+                          Assert.Equal("Lisbon", combo.Text)
+                          Ui.WhenShown(Of frmDG)(Sub(f)
+                                                     f.DataGrid1.CurrentRowIndex = 0
+                                                     Ui.Click(f.btnCancel)
+                                                 End Sub)
+                          PressInsert(combo)
+                          Assert.Equal("Lisbon", combo.Text)
+                          Ui.WhenShown(Of frmDG)(Sub(f)
+                                                     f.DataGrid1.CurrentRowIndex = 0
+                                                     Ui.Invoke(f.DataGrid1, "OnKeyDown", New KeyEventArgs(Keys.Escape))
+                                                 End Sub)
+                          PressInsert(combo)
+                          Assert.Equal("Lisbon", combo.Text)
+                      End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RowsChangedInThePickListTakeTheGridsMasterValues()
+        Dim combo As New DataGridComboBox
+        combo.ChildFields(0) = "CountryId"
+        combo.MasterFields(0) = "Id"
+        InGrid(combo, Sub(grid)
+                          grid.CurrentRowIndex = 1
+                          Dim cities As DataTable = DirectCast(combo.DataSource, DataTable)
+                          Ui.WhenShown(Of frmDG)(Sub(f)
+                                                     Assert.Equal("Id,Name", String.Join(",", From c As DataGridColumnStyle In f.DataGrid1.TableStyles(0).GridColumnStyles Select c.HeaderText))
+                                                     f.Tbl.Rows(1)("Name") = "Bonn"
+                                                     f.DataGrid1.CurrentRowIndex = 1
+                                                     Ui.Click(f.btnOk)
+                                                 End Sub)
+                          PressInsert(combo)
+                          Assert.Equal("Bonn", combo.Text)
+                          Assert.Equal(2, cities.Rows(1)("CountryId"))
+                          Assert.Null(cities.GetChanges())
+                      End Sub)
+    End Sub
+
+End Class
