@@ -7,7 +7,7 @@ Imports System.Reflection
 Public Module Ui
 
     ''' <summary>What failed in a dialog answered by WhenShown; ShowDialog throws it.</summary>
-    Private Failure As Exception
+    Private DialogFailure As Exception
 
     ''' <summary>Shows form modally, runs act once it is shown, and closes it if act left it open.</summary>
     Public Sub ShowDialog(ByVal form As Form, ByVal act As Action)
@@ -21,8 +21,8 @@ Public Module Ui
                                    If form.Visible Then form.Close()
                                End Sub
         form.ShowDialog()
-        If failure Is Nothing Then failure = Ui.Failure
-        Ui.Failure = Nothing
+        If failure Is Nothing Then failure = DialogFailure
+        DialogFailure = Nothing
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
@@ -69,7 +69,7 @@ Public Module Ui
                                            Activate(newest)
                                            act(DirectCast(newest, T))
                                        Catch ex As Exception
-                                           Failure = ex
+                                           DialogFailure = ex
                                            newest.Close()
                                        End Try
                                    End If
