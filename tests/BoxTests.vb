@@ -10,6 +10,14 @@ Public Class BoxTests
         Return DirectCast(Ui.GetField(box, "tip"), ToolTip).GetToolTip(box)
     End Function
 
+    ''' <summary>A DateTimeBox for stencil, with delimiter when one is given.</summary>
+    Private Shared Function DateBox(ByVal stencil As Stencils, Optional ByVal delimiter As String = Nothing) As DateTimeBox
+        Dim d As New DateTimeBox With {.Size = New Size(120, 20)}
+        d.box.Stencil = stencil
+        If delimiter IsNot Nothing Then d.box.DelimiterChar = delimiter
+        Return d
+    End Function
+
     ''' <summary>Hosts box beside a second text box, which takes the focus on Leave.</summary>
     Private Shared Sub WithLeave(ByVal box As Control, ByVal act As Action(Of Action))
         Dim other As New TextBox With {.Location = New Point(0, 100)}
@@ -66,9 +74,7 @@ Public Class BoxTests
 
     <Fact>
     Public Sub DateTimeBoxAddsDelimitersAsTyped()
-        Dim d As New DateTimeBox With {.Size = New Size(120, 20)}
-        d.box.Stencil = Stencils.DDMMYYYY
-        d.box.DelimiterChar = "."
+        Dim d As DateTimeBox = DateBox(Stencils.DDMMYYYY, ".")
         Ui.Host(d, Sub()
                        Ui.Type("07032026")
                        Assert.Equal("07.03.2026", d.box.Text)
@@ -79,8 +85,7 @@ Public Class BoxTests
 
     <Fact>
     Public Sub DateTimeBoxPadsSplitsAndRefuses()
-        Dim d As New DateTimeBox With {.Size = New Size(120, 20)}
-        d.box.Stencil = Stencils.DDMMYYYY
+        Dim d As DateTimeBox = DateBox(Stencils.DDMMYYYY)
         WithLeave(d, Sub(leave)
                          Ui.Type("75")
                          Assert.Equal("07/5", d.box.Text)
@@ -89,8 +94,7 @@ Public Class BoxTests
                          leave()
                          Assert.Equal("", d.box.Text)
                      End Sub)
-        d = New DateTimeBox With {.Size = New Size(120, 20)}
-        d.box.Stencil = Stencils.MMDDYYYY
+        d = DateBox(Stencils.MMDDYYYY)
         Ui.Host(d, Sub()
                        Ui.Type("2")
                        Assert.Equal("02/", d.box.Text)
@@ -98,9 +102,7 @@ Public Class BoxTests
                        Assert.Equal("02/30", d.box.Text)
                        Assert.Equal("Make sure this month has that day", TipOf(d.box))
                    End Sub)
-        d = New DateTimeBox With {.Size = New Size(120, 20)}
-        d.box.Stencil = Stencils.HHMM24
-        d.box.DelimiterChar = ":"
+        d = DateBox(Stencils.HHMM24, ":")
         WithLeave(d, Sub(leave)
                          Ui.Type("25")
                          Assert.Equal("02:5", d.box.Text)
@@ -113,9 +115,7 @@ Public Class BoxTests
 
     <Fact>
     Public Sub DateTimeBoxTogglesAmPmForTwelveHourStencils()
-        Dim d As New DateTimeBox With {.Size = New Size(120, 20)}
-        d.box.Stencil = Stencils.HHMMSS12
-        d.box.DelimiterChar = ":"
+        Dim d As DateTimeBox = DateBox(Stencils.HHMMSS12, ":")
         Ui.Host(d, Sub()
                        Assert.True(d.AMPM.Visible)
                        Ui.Type("0930p")
