@@ -1,7 +1,7 @@
 ''' <summary>
-''' DataGridComboBox: type-ahead completion and the Insert pick list. Mono's DataGrid keeps the key
-''' presses of its child controls while none of its own cells is edited, so typing is tried on a
-''' form, and Insert reaches the box in a grid through the box's own KeyDown.
+''' DataGridComboBox in a DataGrid: type-ahead completion and the Insert pick list. Each box is
+''' clicked with the X pointer, then typed into; the pick-list tests press Insert through the box's
+''' own KeyDown.
 ''' </summary>
 Public Class ComboBoxTests
 
@@ -22,8 +22,8 @@ Public Class ComboBoxTests
         combo.SetBounds(200, 0, 150, 20)
         grid.Controls.Add(combo)
         Ui.Host(grid, Sub()
-                          combo.Focus()
-                          Application.DoEvents()
+                          Ui.ClickOnScreen(combo)
+                          combo.SelectAll()
                           act(grid)
                       End Sub)
     End Sub
@@ -35,8 +35,7 @@ Public Class ComboBoxTests
     <Fact>
     Public Sub TypingCompletesToTheFirstMatchingEntry()
         Dim combo As New DataGridComboBox
-        Fill(combo)
-        Ui.Host(combo, Sub()
+        InGrid(combo, Sub(grid)
                           Ui.Type("be")
                           Assert.Equal("Berlin", combo.Text)
                           Assert.Equal(2, combo.SelectionStart)
@@ -45,8 +44,7 @@ Public Class ComboBoxTests
                           Assert.Equal(2, combo.SelectionStart)
                       End Sub)
         combo = New DataGridComboBox With {.CaseSensitiveSearch = True}
-        Fill(combo)
-        Ui.Host(combo, Sub()
+        InGrid(combo, Sub(grid)
                           Ui.Type("b")
                           Assert.Equal("", combo.Text)
                           Ui.Type("Bern")

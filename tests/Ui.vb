@@ -48,6 +48,17 @@ Public Module Ui
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Clicks control with the X pointer, as a user does, once a double-click time has passed, so
+    ''' that Mono does not take it for the second half of a double click on an earlier form.
+    ''' </summary>
+    Public Sub ClickOnScreen(ByVal control As Control)
+        Threading.Thread.Sleep(SystemInformation.DoubleClickTime)
+        Dim spot As Point = control.PointToScreen(New Point(10, control.Height \ 2))
+        Process.Start("/usr/bin/xdotool", "mousemove --sync " & spot.X & " " & spot.Y & " click 1").WaitForExit()
+        Application.DoEvents()
+    End Sub
+
     ''' <summary>Types keys (SendKeys syntax) into the focused control.</summary>
     Public Sub Type(ByVal keys As String)
         SendKeys.SendWait(keys)
