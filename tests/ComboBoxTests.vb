@@ -5,20 +5,16 @@
 ''' </summary>
 Public Class ComboBoxTests
 
-    Private Shared Sub Fill(ByVal combo As DataGridComboBox)
-        Dim cities As DataTable = Names("Amsterdam", "Berlin", "Bern", "Lisbon")
-        cities.Columns.Add("CountryId", GetType(Integer))
-        combo.DataSource = cities
-        combo.DisplayMember = "Name"
-        combo.ValueMember = "Id"
-    End Sub
-
     ''' <summary>Hosts a combo box listing cities in a grid bound to a DataSet of countries.</summary>
     Private Shared Sub InGrid(ByVal combo As DataGridComboBox, ByVal act As Action(Of DataGrid))
         Dim countries As New DataSet
         countries.Tables.Add(Names("Netherlands", "Germany", "Portugal"))
         Dim grid As New DataGrid With {.Size = New Size(380, 250), .DataSource = countries, .DataMember = "Names"}
-        Fill(combo)
+        Dim cities As DataTable = Names("Amsterdam", "Berlin", "Bern", "Lisbon")
+        cities.Columns.Add("CountryId", GetType(Integer))
+        combo.DataSource = cities
+        combo.DisplayMember = "Name"
+        combo.ValueMember = "Id"
         combo.SetBounds(200, 0, 150, 20)
         grid.Controls.Add(combo)
         Ui.Host(grid, Sub()
