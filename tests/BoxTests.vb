@@ -153,10 +153,13 @@ Public Class BoxTests
 
     <Fact>
     Public Sub KeysInABoxHostedInAGridMoveTheGridCell()
-        ' Each key, the cell it starts from (row, column) and the cell the grid moves to.
-        Dim cases As Object()() = {New Object() {"{DOWN}", 10, 1, 11, 1}, New Object() {"{UP}", 10, 1, 9, 1},
-                                   New Object() {"{END}{END}", 10, 0, 10, 2}, New Object() {"{HOME}{HOME}", 10, 2, 10, 0},
-                                   New Object() {"{ENTER}", 10, 2, 11, 2}}
+        ' Each key as X names it, the cell it starts from (row, column), the cell the grid moves to and,
+        ' for the page keys, the screens of rows added to that row. Mono's SendKeys sends a wrong key
+        ' code for the page keys. DoEvents hands Enter to the box without the dialog-key step in which
+        ' Mono's grid takes it in a running program.
+        Dim cases As Object()() = {New Object() {"Down", 10, 1, 11, 1}, New Object() {"Up", 10, 1, 9, 1},
+                                   New Object() {"End End", 10, 0, 10, 2}, New Object() {"Home Home", 10, 2, 10, 0},
+                                   New Object() {"Return", 10, 2, 11, 2}, New Object() {"Next", 10, 1, 10, 1, 1}, New Object() {"Prior", 20, 1, 20, 1, -1}}
         For Each make As Func(Of Control) In New Func(Of Control)() {Function() New NumericBox(), Function() New DateTimeBox(), Function() New FractionBox()}
             For Each c As Object() In cases
                 Dim t As New DataTable("T")
@@ -170,10 +173,11 @@ Public Class BoxTests
                                   grid.CurrentCell = New DataGridCell(CInt(c(1)), CInt(c(2)))
                                   box.Controls(0).Focus()
                                   Application.DoEvents()
-                                  Ui.Type(CStr(c(0)))
+                                  Ui.Press(CStr(c(0)))
                                   grid.Focus()
                                   Application.DoEvents()
-                                  Assert.Equal(New DataGridCell(CInt(c(3)), CInt(c(4))), grid.CurrentCell)
+                                  Dim pages As Integer = If(c.Length > 5, CInt(c(5)), 0)
+                                  Assert.Equal(New DataGridCell(CInt(c(3)) + pages * grid.VisibleRowCount, CInt(c(4))), grid.CurrentCell)
                               End Sub)
             Next
         Next

@@ -59,6 +59,12 @@ Public Module Ui
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Presses keys (xdotool key names) on the X display, which types them into the active form.</summary>
+    Public Sub Press(ByVal keys As String)
+        Process.Start("/usr/bin/xdotool", "key " & keys).WaitForExit()
+        Application.DoEvents()
+    End Sub
+
     ''' <summary>Types keys (SendKeys syntax) into the focused control.</summary>
     Public Sub Type(ByVal keys As String)
         SendKeys.SendWait(keys)
