@@ -157,9 +157,9 @@ Public Class BoxTests
         ' for the page keys, the screens of rows added to that row. Mono's SendKeys sends a wrong key
         ' code for the page keys. DoEvents hands Enter to the box without the dialog-key step in which
         ' Mono's grid takes it in a running program.
-        Dim cases As Object()() = {New Object() {"Down", 10, 1, 11, 1}, New Object() {"Up", 10, 1, 9, 1},
-                                   New Object() {"End End", 10, 0, 10, 2}, New Object() {"Home Home", 10, 2, 10, 0},
-                                   New Object() {"Return", 10, 2, 11, 2}, New Object() {"Next", 10, 1, 10, 1, 1}, New Object() {"Prior", 20, 1, 20, 1, -1}}
+        Dim cases As Object()() = {New Object() {"Down", 10, 1, 11, 1, 0}, New Object() {"Up", 10, 1, 9, 1, 0},
+                                   New Object() {"End End", 10, 0, 10, 2, 0}, New Object() {"Home Home", 10, 2, 10, 0, 0},
+                                   New Object() {"Return", 10, 2, 11, 2, 0}, New Object() {"Next", 10, 1, 10, 1, 1}, New Object() {"Prior", 20, 1, 20, 1, -1}}
         For Each make As Func(Of Control) In New Func(Of Control)() {Function() New NumericBox(), Function() New DateTimeBox(), Function() New FractionBox()}
             For Each c As Object() In cases
                 Dim t As New DataTable("T")
@@ -176,8 +176,7 @@ Public Class BoxTests
                                   Ui.Press(CStr(c(0)))
                                   grid.Focus()
                                   Application.DoEvents()
-                                  Dim pages As Integer = If(c.Length > 5, CInt(c(5)), 0)
-                                  Assert.Equal(New DataGridCell(CInt(c(3)) + pages * grid.VisibleRowCount, CInt(c(4))), grid.CurrentCell)
+                                  Assert.Equal(New DataGridCell(CInt(c(3)) + CInt(c(5)) * grid.VisibleRowCount, CInt(c(4))), grid.CurrentCell)
                               End Sub)
             Next
         Next

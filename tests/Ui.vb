@@ -44,8 +44,7 @@ Public Module Ui
     ''' Xvfb runs no window manager to do that.
     ''' </summary>
     Public Sub Activate(ByVal form As Form)
-        Process.Start("/usr/bin/xdotool", "windowfocus --sync " & form.Handle.ToString()).WaitForExit()
-        Application.DoEvents()
+        Xdotool("windowfocus --sync " & form.Handle.ToString())
     End Sub
 
     ''' <summary>
@@ -55,13 +54,17 @@ Public Module Ui
     Public Sub ClickOnScreen(ByVal control As Control)
         Threading.Thread.Sleep(SystemInformation.DoubleClickTime)
         Dim spot As Point = control.PointToScreen(New Point(10, control.Height \ 2))
-        Process.Start("/usr/bin/xdotool", "mousemove --sync " & spot.X & " " & spot.Y & " click 1").WaitForExit()
-        Application.DoEvents()
+        Xdotool("mousemove --sync " & spot.X & " " & spot.Y & " click 1")
     End Sub
 
     ''' <summary>Presses keys (xdotool key names) on the X display, which types them into the active form.</summary>
     Public Sub Press(ByVal keys As String)
-        Process.Start("/usr/bin/xdotool", "key " & keys).WaitForExit()
+        Xdotool("key " & keys)
+    End Sub
+
+    ''' <summary>Runs xdotool with args and lets the forms handle what it sent.</summary>
+    Private Sub Xdotool(ByVal args As String)
+        Process.Start("/usr/bin/xdotool", args).WaitForExit()
         Application.DoEvents()
     End Sub
 
