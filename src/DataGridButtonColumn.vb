@@ -252,7 +252,6 @@ Public Class DataGridButtonColumn
         End If
         Me.Btn.Text = String.Empty
         Dim TempRect As Rectangle = Bounds
-        OldVal = Me.Btn.Text
         If CellIsVisible Then
             Bounds.Offset(xMargin, yMargin)
             Bounds.Width -= xMargin * 2
@@ -269,6 +268,7 @@ Public Class DataGridButtonColumn
         Catch ex As FormatException
         End Try
         CurVal = Btn.Text
+        OldVal = CurVal
         If InstantText IsNot Nothing Then Me.Btn.Text = InstantText
         Me.Btn.RightToLeft = MyClass.DataGridTableStyle.DataGrid.RightToLeft
         Me.Btn.Focus()
@@ -389,6 +389,8 @@ Public Class DataGridButtonColumn
         Dim BackBrush As Brush = New SolidBrush(MyClass.DataGridTableStyle.BackColor)
         Dim ForeBrush As Brush = New SolidBrush(MyClass.DataGridTableStyle.ForeColor)
         PaintText(g, Bounds, Text, BackBrush, ForeBrush, AlignToRight)
+        BackBrush.Dispose()
+        ForeBrush.Dispose()
     End Sub
 
 
@@ -411,6 +413,7 @@ Public Class DataGridButtonColumn
         g.FillRectangle(BackBrush, TextBounds)
         TextBounds.Offset(0, yMargin)
         TextBounds.Height -= yMargin
+        rtTb = TextBounds
         g.DrawString(Text, MyClass.DataGridTableStyle.DataGrid.Font, ForeBrush, rtTb, sf)
         sf.Dispose()
     End Sub

@@ -182,7 +182,7 @@ Public Class DataGridDateTimeColumn
                 Try
                     Dim typ As Type, DTi As DateTime, DTR As DateTime
                     If DataSourceType = "DataSet" Then
-                        typ = Me.DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(Me.MappingName).DataType
+                        typ = CType(DataSource.List, DataView).Table.Columns(Me.MappingName).DataType
                     Else
                         typ = Me.DataGridTableStyle.DataGrid.DataSource.Columns(Me.MappingName).DataType
                     End If
@@ -402,7 +402,6 @@ Public Class DataGridDateTimeColumn
         With Me.txtBox
             .box.Text = String.Empty
             Dim originalBounds As System.Drawing.Rectangle = Bounds
-            OldVal = .box.Text
             If CellIsVisible Then
                 Bounds.Offset(xMargin, yMargin)
                 Bounds.Width -= xMargin * 2
@@ -418,7 +417,7 @@ Public Class DataGridDateTimeColumn
             Try
                 Dim typ As Type
                 If DataSourceType = "DataSet" Then
-                    typ = Me.DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(Me.MappingName).DataType
+                    typ = CType(Source.List, DataView).Table.Columns(Me.MappingName).DataType
                 Else
                     typ = Me.DataGridTableStyle.DataGrid.DataSource.Columns(Me.MappingName).DataType
                 End If
@@ -470,6 +469,7 @@ Public Class DataGridDateTimeColumn
             Catch err As FormatException
             End Try
             CurVal = Me.txtBox.box.Text
+            OldVal = CurVal
             If InstantText IsNot Nothing Then
                 Me.txtBox.box.Text = InstantText
             End If
@@ -488,7 +488,7 @@ Public Class DataGridDateTimeColumn
                         st = Mid(st, 1, InStr(st, "'") - 1)
                         Dim typ As Type
                         If DataSourceType = "DataSet" Then
-                            typ = Me.DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(st).DataType
+                            typ = CType(Source.List, DataView).Table.Columns(st).DataType
                         Else
                             typ = Me.DataGridTableStyle.DataGrid.DataSource.Columns(st).DataType
                         End If
@@ -562,12 +562,13 @@ Public Class DataGridDateTimeColumn
                 Catch err As FormatException
                 End Try
                 If DataSourceType = "DataSet" = False And DataSourceType = "DataTable" = False Then
-                    MessageBox.Show("You are using the not eligible DataSource '" & DataSourceType & "' DataType for your DataGrid control!" + Chr(10) + "You must use System.Data.DataSet or System.Data.DataTable only as a DataSource.", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    ' Edit names the DataSource it does not take; a cell of any other source shows its text.
+                    Me.PaintText(g, Bounds, Text, AlignToRight)
                     Exit Sub
                 End If
                 Dim typ As Type
                 If DataSourceType = "DataSet" Then
-                    typ = Me.DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(Me.MappingName).DataType
+                    typ = CType(Source.List, DataView).Table.Columns(Me.MappingName).DataType
                 Else
                     typ = Me.DataGridTableStyle.DataGrid.DataSource.Columns(Me.MappingName).DataType
                 End If
@@ -611,12 +612,13 @@ Public Class DataGridDateTimeColumn
                 Catch err As FormatException
                 End Try
                 If DataSourceType = "DataSet" = False And DataSourceType = "DataTable" = False Then
-                    MessageBox.Show("You are using the not eligible DataSource '" & DataSourceType & "' DataType for your DataGrid control!" + Chr(10) + "You must use System.Data.DataSet or System.Data.DataTable only as a DataSource.", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    ' Edit names the DataSource it does not take; a cell of any other source shows its text.
+                    Me.PaintText(g, Bounds, Text, BackBrush, ForeBrush, AlignToRight)
                     Exit Sub
                 End If
                 Dim typ As Type
                 If DataSourceType = "DataSet" Then
-                    typ = Me.DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(Me.MappingName).DataType
+                    typ = CType(Source.List, DataView).Table.Columns(Me.MappingName).DataType
                 Else
                     typ = Me.DataGridTableStyle.DataGrid.DataSource.Columns(Me.MappingName).DataType
                 End If
@@ -709,6 +711,8 @@ Public Class DataGridDateTimeColumn
         Dim BackBrush As Brush = New SolidBrush(Me.DataGridTableStyle.BackColor)
         Dim ForeBrush As Brush = New SolidBrush(Me.DataGridTableStyle.ForeColor)
         PaintText(g, Bounds, Text, BackBrush, ForeBrush, AlignToRight)
+        BackBrush.Dispose()
+        ForeBrush.Dispose()
     End Sub
 
     Private Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, ByVal Text As String, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
@@ -728,6 +732,7 @@ Public Class DataGridDateTimeColumn
         g.FillRectangle(BackBrush, TextBounds)
         TextBounds.Offset(0, Me.yMargin)
         TextBounds.Height -= Me.yMargin
+        rectF = TextBounds
         g.DrawString(Text, Me.DataGridTableStyle.DataGrid.Font, ForeBrush, rectF, format)
         format.Dispose()
     End Sub

@@ -210,8 +210,6 @@ Public Class DataGridDateTimePicker
 
                 Dim _bounds As Rectangle = Bounds
 
-                OldVal = .Text
-
                 If CellIsVisible Then
                     Bounds.Offset(xMargin, yMargin)
                     Bounds.Width -= xMargin * 2
@@ -234,6 +232,7 @@ Public Class DataGridDateTimePicker
                 End Try
 
                 CurVal = .Text
+                OldVal = CurVal
 
                 If Not (InstantText Is Nothing) Then .Text = InstantText
 
@@ -252,7 +251,7 @@ Public Class DataGridDateTimePicker
                             Dim _s As String = CType(ex, Exception).Message.Substring(InStr(CType(ex, Exception).Message, "'"))
                             _s = Mid(_s, 1, InStr(_s, "'") - 1)
                             Dim _type As System.Type
-                            If DataSourceType = "DataSet" Then _type = CType(DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(_s).DataType, System.Type) Else _type = CType(DataGridTableStyle.DataGrid.DataSource.Columns(_s).DataType, System.Type)
+                            If DataSourceType = "DataSet" Then _type = CType(CType(Source.List, DataView).Table.Columns(_s).DataType, System.Type) Else _type = CType(DataGridTableStyle.DataGrid.DataSource.Columns(_s).DataType, System.Type)
                             Dim _xx As Integer = DataGridComboBoxColumn.ColumnDataType(Mid(_type.ToString, 8))
 
                             Dim _value As Object
@@ -303,7 +302,7 @@ Public Class DataGridDateTimePicker
         Dim _desiredText As String = GetText(Value)
 
         While Not (i = -1)
-            i = _desiredText.IndexOf("r\n", i + 1)
+            i = _desiredText.IndexOf(vbCrLf, Math.Min(i + 1, _desiredText.Length))
             j = j + 1
         End While
 
@@ -430,6 +429,8 @@ Public Class DataGridDateTimePicker
         Dim _backBrush As Brush = New SolidBrush(DataGridTableStyle.BackColor)
         Dim _foreBrush As Brush = New SolidBrush(DataGridTableStyle.ForeColor)
         PaintText(g, Bounds, Text, _backBrush, _foreBrush, AlignToRight)
+        _backBrush.Dispose()
+        _foreBrush.Dispose()
 
     End Sub
 
@@ -453,6 +454,7 @@ Public Class DataGridDateTimePicker
         g.FillRectangle(BackBrush, _bounds)
         _bounds.Offset(0, yMargin)
         _bounds.Height -= yMargin
+        _rectf = _bounds
         g.DrawString(Text, DataGridTableStyle.DataGrid.Font, ForeBrush, _rectf, flags)
         flags.Dispose()
     End Sub

@@ -189,7 +189,6 @@ Public Class DataGridMemoColumn
                 ' Use the Bounds in all our calculations.
                 ' Save it since we have to return the original bounds if not visible:
                 Dim OriginalBounds As Rectangle = Bounds
-                OldVal = .Text
                 If CellIsVisible Then
                     ' Position the button so that it lies just on top of the cell's text
                     ' Keep in mind the border
@@ -213,6 +212,7 @@ Public Class DataGridMemoColumn
 
 
                 CurVal = .Text
+                OldVal = CurVal
                 ' In this case we also use the InstantText if possible: 
                 ' Click turned to F2 triggers an edit in progress where the
                 ' input key is relayed to the cell editor via the InstantText variable
@@ -303,6 +303,8 @@ Public Class DataGridMemoColumn
         Dim BackBr As Brush = New SolidBrush(DataGridTableStyle.BackColor)
         Dim ForeBr As Brush = New SolidBrush(DataGridTableStyle.ForeColor)
         PaintText(g, Bounds, Text, BackBr, ForeBr, AlignToRight)
+        BackBr.Dispose()
+        ForeBr.Dispose()
     End Sub
     Private Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, ByVal _
           Text As String, ByVal BackBrush As Brush, _
@@ -342,6 +344,7 @@ Public Class DataGridMemoColumn
         ' Take away the cell's margin and border
         rect1.Offset(0, Me.yMargin)
         rect1.Height -= Me.yMargin
+        rectF1 = rect1
         ' Draw the text:
         g.DrawString(Text, Me.DataGridTableStyle.DataGrid.Font, ForeBrush, rectF1, sf)
         ' Dispose local objects in safe mode

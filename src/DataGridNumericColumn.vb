@@ -167,7 +167,7 @@ Public Class DataGridNumericColumn
                 Try
                     Dim ColumnType As Type
                     If DataSourceType = "DataSet" Then
-                        ColumnType = DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(MappingName).DataType
+                        ColumnType = CType(DataSource.List, DataView).Table.Columns(MappingName).DataType
                     Else
                         ColumnType = DataGridTableStyle.DataGrid.DataSource.Columns(MappingName).DataType
                     End If
@@ -282,7 +282,6 @@ Public Class DataGridNumericColumn
         With txtBox
             .box.Text = String.Empty
             Dim cBounds As Rectangle = Bounds
-            OldVal = .box.Text
             If CellIsVisible Then
                 Bounds.Offset(xMargin, yMargin)
                 Bounds.Width -= xMargin * 2
@@ -302,6 +301,7 @@ Public Class DataGridNumericColumn
             Catch ex As FormatException
             End Try
             CurVal = .box.Text
+            OldVal = CurVal
             If Not InstantText Is Nothing Then
                 .box.Text = InstantText
             End If
@@ -320,7 +320,7 @@ Here:
                     ErrColName = Mid(ErrColName, 1, InStr(ErrColName, "'") - 1)
                     Dim ColumnType As Type
                     If DataSourceType = "DataSet" Then
-                        ColumnType = DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(ErrColName).DataType
+                        ColumnType = CType(Source.List, DataView).Table.Columns(ErrColName).DataType
                     Else
                         ColumnType = DataGridTableStyle.DataGrid.DataSource.Columns(ErrColName).DataType
                     End If
@@ -369,7 +369,7 @@ Here:
         Dim count As Integer = 0
         Dim s As String = GetText(Value)
         Do While (index <> -1)
-            index = s.IndexOf("r\n", (index + 1))
+            index = s.IndexOf(vbCrLf, Math.Min(index + 1, s.Length))
             count += 1
         Loop
         Return DataGridTableStyle.DataGrid.Font.Height * count + yMargin
@@ -457,6 +457,8 @@ Here:
         Dim backBrush As Brush = New SolidBrush(Me.DataGridTableStyle.BackColor)
         Dim foreBrush As Brush = New SolidBrush(Me.DataGridTableStyle.ForeColor)
         PaintText(g, Bounds, Text, backBrush, foreBrush, AlignToRight)
+        backBrush.Dispose()
+        foreBrush.Dispose()
     End Sub
     Private Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, ByVal Text As String, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
         Dim rect As Rectangle = TextBounds
@@ -477,6 +479,7 @@ Here:
         g.FillRectangle(BackBrush, rect)
         rect.Offset(0, yMargin)
         rect.Height -= yMargin
+        bounds = rect
         g.DrawString(Text, Me.DataGridTableStyle.DataGrid.Font, ForeBrush, bounds, format)
         format.Dispose()
     End Sub

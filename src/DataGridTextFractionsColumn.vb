@@ -316,7 +316,6 @@ Public Class DataGridTextFractionsColumn
             ' keep the original size of displayed cell
             Dim oldrect As Rectangle = Bounds
 
-            OldVal = tb.box.Text
             If (CellIsVisible) Then
                 Bounds.Offset(xMargin, yMargin)
                 Bounds.Width = Bounds.Width - xMargin * 2
@@ -341,6 +340,7 @@ Public Class DataGridTextFractionsColumn
 
             End Try
             CurVal = tb.box.Text
+            OldVal = CurVal
             If Not (InstantText Is Nothing) Then
                 tb.box.Text = InstantText
             End If
@@ -365,7 +365,7 @@ Public Class DataGridTextFractionsColumn
                         g1 = Mid(g1, 1, InStr(g1, "'") - 1)
                         Dim dstype As Type
                         If DataSourceType = "DataSet" Then
-                            dstype = DataGridTableStyle.DataGrid.DataSource.Tables(0).Columns(g1).DataType
+                            dstype = CType(Source.List, DataView).Table.Columns(g1).DataType
                         Else
                             dstype = DataGridTableStyle.DataGrid.DataSource.Columns(g1).DataType
                         End If
@@ -582,6 +582,8 @@ ll:
         Dim BackBrush As Brush = New SolidBrush(DataGridTableStyle.BackColor)
         Dim ForeBrush As Brush = New SolidBrush(DataGridTableStyle.ForeColor)
         PaintText(g, Bounds, Text, BackBrush, ForeBrush, AlignToRight)
+        BackBrush.Dispose()
+        ForeBrush.Dispose()
     End Sub
 
     Private Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, ByVal Text As String, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
@@ -608,6 +610,7 @@ ll:
 
         EntirePaint.Offset(0, yMargin)
         EntirePaint.Height -= yMargin
+        PaintRectangle = EntirePaint
 
         g.DrawString(Text, DataGridTableStyle.DataGrid.Font, ForeBrush, PaintRectangle, sf)
         sf.Dispose()

@@ -11,9 +11,10 @@ Public Class ColumnEditTests
 
     ''' <summary>
     ''' Shows a grid with column over a one-row table holding value, puts the column in edit the way
-    ''' Edit leaves it, and runs act with the grid's CurrencyManager.
+    ''' Edit leaves it, and runs act with the grid's CurrencyManager. With inDataSet, the grid shows
+    ''' the table through a DataSet whose first table is another one.
     ''' </summary>
-    Private Shared Sub Editing(ByVal column As DataGridColumnStyle, ByVal type As Type, ByVal value As Object, ByVal act As Action(Of DataTable, CurrencyManager))
+    Private Shared Sub Editing(ByVal column As DataGridColumnStyle, ByVal type As Type, ByVal value As Object, ByVal act As Action(Of DataTable, CurrencyManager), Optional ByVal inDataSet As Boolean = False)
         Dim table As New DataTable("T")
         table.Columns.Add("V", type)
         table.Rows.Add(value)
@@ -22,11 +23,17 @@ Public Class ColumnEditTests
         style.GridColumnStyles.Add(column)
         Dim grid As New DataGrid With {.Dock = DockStyle.Fill}
         grid.TableStyles.Add(style)
-        grid.DataSource = table
+        Dim source As Object = table
+        If inDataSet Then
+            source = New DataSet
+            source.Tables.Add(Names("First"))
+            source.Tables.Add(table)
+        End If
+        grid.SetDataBinding(source, If(inDataSet, "T", ""))
         Ui.Host(grid, Sub()
                           Ui.SetField(column, "InEdit", True)
-                          If column.GetType().GetField("DataSourceType", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) IsNot Nothing Then Ui.SetField(column, "DataSourceType", "DataTable")
-                          act(table, DirectCast(grid.BindingContext(table), CurrencyManager))
+                          If column.GetType().GetField("DataSourceType", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) IsNot Nothing Then Ui.SetField(column, "DataSourceType", If(inDataSet, "DataSet", "DataTable"))
+                          act(table, DirectCast(grid.BindingContext(source, If(inDataSet, "T", "")), CurrencyManager))
                       End Sub)
     End Sub
 
@@ -47,12 +54,15 @@ Public Class ColumnEditTests
 
     <Fact>
     Public Sub DateColumnCommitsTheTypedDate()
-        Dim column As New DataGridDateTimeColumn(Stencils.DDMMYYYY, Nothing, ".")
-        Editing(column, GetType(DateTime), Old, Sub(table, cm)
-                                                    column.txtBox.box.Text = "24.12.2026"
-                                                    Assert.True(Commit(column, cm))
-                                                    Assert.Equal(New DateTime(2026, 12, 24, 7, 8, 9), table.Rows(0)(0))
-                                                End Sub)
+        ' Also through a DataSet whose first table is not the one the grid shows.
+        For Each inDataSet As Boolean In {False, True}
+            Dim column As New DataGridDateTimeColumn(Stencils.DDMMYYYY, Nothing, ".")
+            Editing(column, GetType(DateTime), Old, Sub(table, cm)
+                                                        column.txtBox.box.Text = "24.12.2026"
+                                                        Assert.True(Commit(column, cm))
+                                                        Assert.Equal(New DateTime(2026, 12, 24, 7, 8, 9), table.Rows(0)(0))
+                                                    End Sub, inDataSet)
+        Next
     End Sub
 
     <Fact>
@@ -99,16 +109,19 @@ Public Class ColumnEditTests
 
     <Fact>
     Public Sub NumericColumnConvertsOrKeepsTheOldValue()
-        Dim column As New DataGridNumericColumn()
-        Editing(column, GetType(Decimal), 1D, Sub(table, cm)
-                                                  column.txtBox.box.Text = "12.5"
-                                                  Assert.True(Commit(column, cm))
-                                                  Assert.Equal(12.5D, table.Rows(0)(0))
-                                                  Ui.SetField(column, "InEdit", True)
-                                                  column.txtBox.box.Text = "1.2.3"
-                                                  Assert.True(Commit(column, cm))
-                                                  Assert.Equal(12.5D, table.Rows(0)(0))
-                                              End Sub)
+        ' Also through a DataSet whose first table is not the one the grid shows.
+        For Each inDataSet As Boolean In {False, True}
+            Dim column As New DataGridNumericColumn()
+            Editing(column, GetType(Decimal), 1D, Sub(table, cm)
+                                                      column.txtBox.box.Text = "12.5"
+                                                      Assert.True(Commit(column, cm))
+                                                      Assert.Equal(12.5D, table.Rows(0)(0))
+                                                      Ui.SetField(column, "InEdit", True)
+                                                      column.txtBox.box.Text = "1.2.3"
+                                                      Assert.True(Commit(column, cm))
+                                                      Assert.Equal(12.5D, table.Rows(0)(0))
+                                                  End Sub, inDataSet)
+        Next
     End Sub
 
     <Fact>

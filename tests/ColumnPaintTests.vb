@@ -11,8 +11,11 @@ Public Class ColumnPaintTests
     Private Shared ReadOnly Morning As New DateTime(2026, 3, 7, 9, 5, 4)
     Private Shared ReadOnly Evening As New DateTime(1998, 11, 28, 21, 45, 30)
 
-    ''' <summary>Shows grid on a form bound to table, runs act, and closes the form.</summary>
-    Private Shared Sub ShowGrid(ByVal table As DataTable, ByVal columns As DataGridColumnStyle(), ByVal act As Action(Of DataGrid), Optional ByVal width As Integer = 120)
+    ''' <summary>
+    ''' Shows grid on a form bound to table (through its DataSet when it has one) or to view, runs
+    ''' act, and closes the form.
+    ''' </summary>
+    Private Shared Sub ShowGrid(ByVal table As DataTable, ByVal columns As DataGridColumnStyle(), ByVal act As Action(Of DataGrid), Optional ByVal width As Integer = 120, Optional ByVal view As DataView = Nothing)
         Dim style As New DataGridTableStyle With {.MappingName = table.TableName}
         For i As Integer = 0 To columns.Length - 1
             columns(i).MappingName = table.Columns(i).ColumnName
@@ -21,7 +24,13 @@ Public Class ColumnPaintTests
         Next
         Dim grid As New DataGrid With {.Dock = DockStyle.Fill, .CaptionVisible = False}
         grid.TableStyles.Add(style)
-        grid.DataSource = table
+        If view IsNot Nothing Then
+            grid.DataSource = view
+        ElseIf table.DataSet IsNot Nothing Then
+            grid.SetDataBinding(table.DataSet, table.TableName)
+        Else
+            grid.DataSource = table
+        End If
         Dim form As New Form With {.ClientSize = New Size(1000, 300)}
         form.Controls.Add(grid)
         Ui.ShowDialog(form, Sub()
@@ -31,7 +40,7 @@ Public Class ColumnPaintTests
                             End Sub)
     End Sub
 
-    ''' <summary>Asserts that cell (row, col) of grid shows text.</summary>
+    ''' <summary>Asserts that cell (row, col) of grid shows text, one pixel (the columns' margin) below its top.</summary>
     Private Shared Sub AssertCell(ByVal grid As DataGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
         Dim bounds As Rectangle = grid.GetCellBounds(row, col)
         Dim selected As Boolean = grid.IsSelected(row)
@@ -40,7 +49,7 @@ Public Class ColumnPaintTests
         Dim expected As New Bitmap(grid.Width, grid.Height)
         Using g As Graphics = Graphics.FromImage(expected), format As New StringFormat(StringFormatFlags.NoWrap)
             g.FillRectangle(New SolidBrush(If(selected, grid.SelectionBackColor, grid.BackColor)), bounds)
-            g.DrawString(text, grid.Font, New SolidBrush(If(selected, grid.SelectionForeColor, grid.ForeColor)), New RectangleF(bounds.X, bounds.Y, bounds.Width, bounds.Height), format)
+            g.DrawString(text, grid.Font, New SolidBrush(If(selected, grid.SelectionForeColor, grid.ForeColor)), New RectangleF(bounds.X, bounds.Y + 1, bounds.Width, bounds.Height - 1), format)
         End Using
         For y As Integer = bounds.Top To bounds.Bottom - 1
             For x As Integer = bounds.Left To bounds.Right - 1
@@ -105,6 +114,20 @@ Public Class ColumnPaintTests
                          AssertCell(grid, 1, col, eveningText(col))
                      Next
                  End Sub, 100)
+    End Sub
+
+    <Fact>
+    Public Sub DateColumnShowsATableBehindAnotherInADataSetOrAView()
+        Dim t As New DataTable("Dates")
+        t.Columns.Add("Due", GetType(DateTime))
+        t.Rows.Add(Morning)
+        t.Rows.Add(Evening)
+        Dim ds As New DataSet
+        ds.Tables.Add(Names("First"))
+        ds.Tables.Add(t)
+        ShowGrid(t, {New DataGridDateTimeColumn(Stencils.DDMMYYYY, Nothing, ".")}, Sub(grid) AssertCell(grid, 0, 0, "07.03.2026"))
+        ' Edit takes only a DataSet or a DataTable; painting shows a view's values as they are.
+        ShowGrid(t, {New DataGridDateTimeColumn(Stencils.DDMMYYYY, Nothing, ".")}, Sub(grid) AssertCell(grid, 0, 0, Morning.ToString()), view:=t.DefaultView)
     End Sub
 
     <Fact>
