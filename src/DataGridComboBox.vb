@@ -199,17 +199,17 @@ Public Class DataGridComboBox
                         If ch.Count > 0 Then
                             Tbl.AcceptChanges()
                             ' The box's parent must be a DataGrid bound to a DataSet. Master
-                            ' values come from its current row in Tables(0).
+                            ' values come from the row current in the grid, as it is sorted.
                             Dim DG As DataGrid = CType(BOX.Parent, DataGrid)
                             Dim ds As DataSet = CType(DG.DataSource, DataSet)
-                            Dim dt As DataTable = ds.Tables(0)
+                            Dim master As DataRowView = CType(DG.BindingContext(ds, DG.DataMember).Current, DataRowView)
                             Dim tRow As DataRow
                             Dim i As Integer
                             ' Every row of Tbl is overwritten here, not only the changed ones.
                             For Each tRow In Tbl.Rows
                                 For i = 0 To 255
                                     If ChildFields(i) <> "" Then
-                                        tRow.Item(ChildFields(i)) = dt.Rows(DG.CurrentRowIndex)(MasterFields(i))
+                                        tRow.Item(ChildFields(i)) = master(MasterFields(i))
                                     Else
                                         Exit For
                                     End If
@@ -225,6 +225,7 @@ Public Class DataGridComboBox
                 End If
                 BOX.Text = Tbl.Rows(.ReturnRow)(BOX.DisplayMember).ToString
                 BOX.Refresh()
+                .Dispose()
             End With
         Catch ex As Exception
 

@@ -93,6 +93,17 @@ Public Class ComboBoxTests
                           Assert.Equal("Bonn", combo.Text)
                           Assert.Equal(2, cities.Rows(1)("CountryId"))
                           Assert.Null(cities.GetChanges())
+                          ' Sorted by name, the grid's second row is Netherlands.
+                          DirectCast(grid.BindingContext(grid.DataSource, grid.DataMember).Current, DataRowView).DataView.Sort = "Name"
+                          grid.CurrentRowIndex = 1
+                          Ui.WhenShown(Of frmDG)(Sub(f)
+                                                     f.Tbl.Rows(3)("Name") = "Porto"
+                                                     f.DataGrid1.CurrentRowIndex = 3
+                                                     Ui.Click(f.btnOk)
+                                                 End Sub)
+                          PressInsert(combo)
+                          Assert.Equal("Porto", combo.Text)
+                          Assert.Equal(1, cities.Rows(3)("CountryId"))
                       End Sub)
     End Sub
 
