@@ -134,9 +134,13 @@ Public Class DialogTests
     <Fact>
     Public Sub ButtonKeepsTheLatestKeyCode()
         Dim b As New RSButton With {.Text = "Go"}
+        Dim clicked As Boolean = False
+        AddHandler b.Click, Sub() clicked = True
         Ui.Host(b, Sub()
                        Ui.Type("{F5}")
                        Assert.Equal(CInt(Keys.F5), b.PreProcessKey)
+                       Ui.Type(" ")
+                       Assert.True(clicked)
                    End Sub)
     End Sub
 
