@@ -22,7 +22,8 @@ Public Class DateTimeBox
 
         Try
 
-            If Me.box.forNavigation Then
+            ' A character message (&H102) holds a character, not a key: "(" is 40 like Down.
+            If Me.box.forNavigation And m.Msg <> &H102 Then
                 ' WParam holds the virtual key code: 13 Enter, 27 Escape, 33/34 Page Up/Down, 35
                 ' End, 36 Home, 37–40 Left, Up, Right, Down.
                 Select Case m.WParam.ToInt32
@@ -38,14 +39,14 @@ Public Class DateTimeBox
                             If MyDG.CurrentRowIndex > 0 Then Me.Finalize() : Me.Navigation = "PGUP"
                     Case 34 : Me.Finalize()
                             Me.Navigation = "PGDN"
-                    ' End, Home and Left need two presses. The first arms edge, and the second
-                    ' moves only if the caret is still at the required end.
+                    ' End, Home and Left need two presses. The first arms edge at the end the key
+                    ' moves to, and the second moves only if the caret is still there.
                     Case 35 : If Me.edge = True Then
                                 Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
                                 Dim MyDGC As DataGridCell = MyDG.CurrentCell
                                 If MyDGC.ColumnNumber + 1 <> MyDG.VisibleColumnCount And Me.box.SelectionStart >= Me.box.TextLength Then Me.Finalize() : Me.Navigation = "END"
                             Else
-                                If Me.box.SelectionStart = 0 Then Me.edge = True
+                                If Me.box.SelectionStart >= Me.box.TextLength Then Me.edge = True
                             End If
                     Case 36 : If Me.edge = True Then
                                 Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)

@@ -19,7 +19,8 @@ Partial Class DateTimeTextBox
     ' It can be modified using the Windows Form Designer.  
     ' Do not modify it using the code editor.
     Private Sub InitializeComponent()
-        Me.tip = New System.Windows.Forms.ToolTip()
+        Me.components = New System.ComponentModel.Container()
+        Me.tip = New System.Windows.Forms.ToolTip(Me.components)
         '
         'StencilTextBox
         '

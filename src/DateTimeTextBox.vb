@@ -98,11 +98,13 @@ Public Class DateTimeTextBox
     Private prevText As String = ""
     Private startText As String = ""
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
+        MyBase.OnGotFocus(e)
         ' Stores the text that OnLostFocus restores when input is partial or invalid.
         Me.startText = Me.Text
     End Sub
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-        ' Any exception, such as CInt on a non-digit, is swallowed and leaves the text as it is.
+        MyBase.OnLostFocus(e)
+        ' Text that throws, such as CInt on a non-digit, reverts as well. Empty text is kept.
         Try
             ' Partial input reverts to the text held on focus. Empty text is kept. MaxLen is 0
             ' until the control has been entered, so this check cannot trigger before then.
@@ -167,10 +169,12 @@ Public Class DateTimeTextBox
                 End If
             End If
         Catch ex As Exception
+            If Me.Text <> "" Then Me.Text = Me.startText
         End Try
     End Sub
 
     Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
+        MyBase.OnKeyUp(e)
         ' Re-runs formatting and validation on every key release, including keys that leave the
         ' text unchanged.
         Me.DateTimeTextBox_TextChanged(Me, e)
@@ -269,6 +273,7 @@ Public Class DateTimeTextBox
     End Sub
 
     Protected Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        MyBase.OnKeyPress(e)
         Try
             If Me._Stencil = Stencils.DDMMYY Or Me._Stencil = Stencils.DDMMYYYY Or Me._Stencil = Stencils.MMDDYY Or Me._Stencil = Stencils.MMDDYYYY Or Me._Stencil = Stencils.YYYYMMDD Then
                 ' An empty delimiter is replaced for good: "/" for dates, ":" for times.
@@ -337,10 +342,12 @@ Public Class DateTimeTextBox
                     End If
                     If Me.SelectionStart = tL Then
                         ' When a field already holds two digits, the delimiter is appended before
-                        ' the new digit is handled. There are at most two delimiters.
+                        ' the new digit is handled, which then starts the next field. There are at
+                        ' most two delimiters.
                         If Me.DgtPos = 3 And Me.DelimitNumber < 2 AndAlso e.KeyChar.ToString <> Me.DelimitChar Then
                             Me.DelimitNumber += 1
                             Me.AppendText(Me.DelimitChar)
+                            Me.DgtPos = 1
                         End If
                         Me.tip.SetToolTip(Me, "")
                         Dim r1 As String
@@ -417,12 +424,15 @@ Public Class DateTimeTextBox
                 Else
                     Dim r As String = CType(IIf(lastDlmtr = -1, Me.Text.Substring(lastDlmtr + 1), Me.Text), String)
 
-                    ' DgtPos = 1 means the current field is empty. A delimiter typed there inserts
-                    ' "0" and then the delimiter.
-                    If Me.DgtPos = 1 Then
+                    ' DgtPos = 2 means the current field holds one digit. A delimiter typed there,
+                    ' before the last field, pads it with "0" and then adds the delimiter. In an
+                    ' empty field it is dropped.
+                    If Me.DgtPos = 2 And Me.DelimitNumber < CInt(IIf(Me._Stencil = Stencils.HHMMSS24 Or Me._Stencil = Stencils.HHMMSS12, 2, 1)) Then
                         Me.Text = r.Insert(lastDlmtr + 1, "0")
                         Me.AppendText(Me.DelimitChar)
                         Me.DelimitNumber += 1
+                        e.Handled = True
+                    ElseIf Me.DgtPos = 1 Then
                         e.Handled = True
                     End If
                 End If
@@ -623,6 +633,7 @@ Public Class DateTimeTextBox
                             If Me.DgtPos = 3 And Me.DelimitNumber < 2 AndAlso e.KeyChar.ToString <> Me.DelimitChar Then
                                 Me.DelimitNumber += 1
                                 Me.AppendText(Me.DelimitChar)
+                                Me.DgtPos = 1
                             End If
                             Me.tip.SetToolTip(Me, "")
                             Dim r1 As String
@@ -730,10 +741,14 @@ Public Class DateTimeTextBox
                             End If
                         Else
                             Dim r As String = CType(IIf(lastDlmtr = -1, Me.Text.Substring(lastDlmtr + 1), Me.Text), String)
-                            If Me.DgtPos = 1 Then
+                            ' A delimiter pads a one-digit day or month field and is dropped in an
+                            ' empty field.
+                            If Me.DgtPos = 2 And Me.DelimitNumber < 2 Then
                                 Me.Text = r.Insert(lastDlmtr + 1, "0")
                                 Me.AppendText(Me.DelimitChar)
                                 Me.DelimitNumber += 1
+                                e.Handled = True
+                            ElseIf Me.DgtPos = 1 Then
                                 e.Handled = True
                             End If
                         End If

@@ -7,7 +7,7 @@ Partial Public Class FractionBox
     ''' </summary>
     Private Navigation As String = ""
     ''' <summary>
-    ''' Set by a first Home, Left or Right press with the caret already at the edge of the text.
+    ''' Set by a first End, Home, Left or Right press with the caret already at the edge of the text.
     ''' Only a second such press leaves the cell.
     ''' </summary>
     Private edge As Boolean = False
@@ -27,7 +27,8 @@ Partial Public Class FractionBox
     Protected Overrides Function ProcessKeyPreview(ByRef m As System.Windows.Forms.Message) As Boolean
 
         Try
-            If box.forNavigation = True Then
+            ' A character message (&H102) holds a character, not a key: "(" is 40 like Down.
+            If box.forNavigation = True And m.Msg <> &H102 Then
 
                 Dim cell As DataGridCell
                 Select Case CType(m.WParam, IntPtr).ToInt32()
@@ -61,7 +62,7 @@ Partial Public Class FractionBox
                                 cell = .CurrentCell
                                 If cell.ColumnNumber + 1 <> .VisibleColumnCount And box.SelectionStart >= box.TextLength Then MyBase.Finalize() : Navigation = "END"
                             End With
-                        ElseIf box.SelectionStart = 0 Then
+                        ElseIf box.SelectionStart >= box.TextLength Then
                             edge = True
                         End If
 

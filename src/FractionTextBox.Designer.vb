@@ -15,7 +15,8 @@ Partial Public Class FractionTextBox
 
     'Обязательно для поддержки конструктора форм Windows Forms
     Private Sub InitializeComponent()
-        Me.tip = New System.Windows.Forms.ToolTip
+        Me.components = New System.ComponentModel.Container()
+        Me.tip = New System.Windows.Forms.ToolTip(Me.components)
         '
         'FractionTextBox
         '

@@ -66,10 +66,12 @@ Partial Public Class FractionTextBox
     End Sub
 
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
+        MyBase.OnGotFocus(e)
         startText = Text
     End Sub
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
+        MyBase.OnLostFocus(e)
         ' Any exception, such as a fraction running past the end of the text, is swallowed and the
         ' current text is kept.
         Try
@@ -126,6 +128,7 @@ Partial Public Class FractionTextBox
     End Sub
 
     Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
+        MyBase.OnKeyUp(e)
         ' Caret moves by keys do not raise TextChanged, so the position state is recomputed after
         ' every key.
         StencilTextBox_TextChanged(Me, e)
@@ -168,7 +171,7 @@ Partial Public Class FractionTextBox
                 Dim partsNames(2) As String
                 Dim i2 As Integer
                 For i2 = 1 To 5
-                    If w + FractionsCode(i2 - 1, 1) < MaxLen AndAlso Me.Text.Substring(w + FractionsCode(i2 - 1, 1) + 1, 1) <> DelimitChar Then
+                    If w + FractionsCode(i2 - 1, 1) < MaxLen AndAlso Me.Text.Substring(w + FractionsCode(i2 - 1, 1), 1) <> DelimitChar Then
                         Me.Text = Me.Text.Substring(0, w + FractionsCode(i2 - 1, 1)) & DelimitChar & Me.Text.Substring(w + FractionsCode(i2 - 1, 1) + 1)
                     End If
                     Dim TextPar As String = Text.Substring(w, FractionsCode(i2 - 1, 1))
@@ -218,6 +221,7 @@ Partial Public Class FractionTextBox
     End Sub
 
     Protected Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        MyBase.OnKeyPress(e)
         If DelimitChar = "" Then DelimitChar = "-"
 
         Dim TextValLen As Integer = Text.Length

@@ -17,8 +17,9 @@ Public Class NumericBox
 	''' </summary>
 	Protected Overrides Function ProcessKeyPreview(ByRef m As System.Windows.Forms.Message) As Boolean
 		Try
-			' If a Char of KeyPress event process show messages and navigation
-			If box.forNavigation = True Then
+			' If a Char of KeyPress event process show messages and navigation. A character
+			' message (&H102) holds a character, not a key: "(" is 40 like Down.
+			If box.forNavigation = True And m.Msg <> &H102 Then
 				Select Case m.WParam.ToInt32
 					Case CInt(Keys.Enter)
 						Finalize()
@@ -56,7 +57,7 @@ Public Class NumericBox
 								Navigation = "END"
 							End If
 						Else
-							If box.SelectionStart = 0 Then
+							If box.SelectionStart >= box.TextLength Then
 								edge = True
 							End If
 						End If

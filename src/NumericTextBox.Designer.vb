@@ -14,7 +14,8 @@ Partial Class NumericTextBox
 	End Sub
 
 	Private Sub InitializeComponent()
-		tip = New System.Windows.Forms.ToolTip()
+		components = New System.ComponentModel.Container()
+		tip = New System.Windows.Forms.ToolTip(components)
 		Me.ResumeLayout()
 	End Sub
 End Class

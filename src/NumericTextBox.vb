@@ -76,10 +76,12 @@ Public Class NumericTextBox
 	End Sub
 
 	Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
+		MyBase.OnGotFocus(e)
 		startText = Text
 	End Sub
 
 	Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
+		MyBase.OnLostFocus(e)
 		Try
 			' A zero MinVal or MaxVal means no limit, so a bound of exactly 0 cannot be set.
 			If MinVal <> 0 Then
@@ -112,6 +114,7 @@ Public Class NumericTextBox
 		End Try
 	End Sub
 	Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
+		MyBase.OnKeyUp(e)
 		NumericBox_TextChanged(Me, e)
 	End Sub
 	Private Sub NumericBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
@@ -140,6 +143,7 @@ Public Class NumericTextBox
 	End Sub
 
 	Protected Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
+		MyBase.OnKeyPress(e)
 		Try
 			tip.SetToolTip(Me, "")
 			' Backspace is always allowed.
@@ -168,9 +172,8 @@ Public Class NumericTextBox
 			If MinVal <> 0 Or MaxVal <> 0 Then prevText = Text
 			If e.KeyChar <> DelimitChar Then
 				If DecimalLength <> 0 = True And pos > 0 = True Then
-					' Extra decimals are refused only when the caret is past the first decimal
-					' place.
-					If decLen >= DecimalLength = True And SelectionStart > pos = True Then
+					' Extra decimals are refused only when the caret is after the delimiter.
+					If decLen >= DecimalLength = True And SelectionStart >= pos = True Then
 						e.Handled = True : ShowErrMessage("Please enter " & CStr(DecimalLength) & " digits after dot only")
 						Exit Sub
 					End If

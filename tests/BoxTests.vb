@@ -80,6 +80,15 @@ Public Class BoxTests
                        Assert.Equal("07.03.2026", d.box.Text)
                        Ui.Type("1")
                        Assert.Equal("07.03.2026", d.box.Text)
+                       ' A delimiter typed after the one the box added is dropped.
+                       d.box.Text = ""
+                       Ui.Type("07.03.2026")
+                       Assert.Equal("07.03.2026", d.box.Text)
+                   End Sub)
+        d = DateBox(Stencils.HHMM24, ":")
+        Ui.Host(d, Sub()
+                       Ui.Press("0 7 colon 4 5")
+                       Assert.Equal("07:45", d.box.Text)
                    End Sub)
     End Sub
 
@@ -152,14 +161,35 @@ Public Class BoxTests
     End Sub
 
     <Fact>
+    Public Sub TextBoxesRaiseTheirKeyAndFocusEvents()
+        For Each make As Func(Of Control) In New Func(Of Control)() {Function() New NumericBox(), Function() New DateTimeBox(), Function() New FractionBox()}
+            Dim box As Control = make()
+            box.Size = New Size(120, 20)
+            Dim raised As New List(Of String)
+            Dim inner As Control = box.Controls(0)
+            AddHandler inner.GotFocus, Sub() raised.Add("GotFocus")
+            AddHandler inner.KeyPress, Sub() raised.Add("KeyPress")
+            AddHandler inner.KeyUp, Sub() raised.Add("KeyUp")
+            AddHandler inner.LostFocus, Sub() raised.Add("LostFocus")
+            WithLeave(box, Sub(leave)
+                               Ui.Type("1")
+                               leave()
+                           End Sub)
+            Assert.Equal("GotFocus,KeyPress,KeyUp,LostFocus", String.Join(",", raised.Distinct().OrderBy(Function(name) name)))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub KeysInABoxHostedInAGridMoveTheGridCell()
-        ' Each key as X names it, the cell it starts from (row, column), the cell the grid moves to and,
-        ' for the page keys, the screens of rows added to that row. Mono's SendKeys sends a wrong key
+        ' Each key as X names it, the cell it starts from (row, column), the cell the grid moves to,
+        ' for the page keys, the screens of rows added to that row and, where given, the box's text. A
+        ' typed character such as "(" moves nothing. Mono's SendKeys sends a wrong key
         ' code for the page keys. DoEvents hands Enter to the box without the dialog-key step in which
         ' Mono's grid takes it in a running program.
         Dim cases As Object()() = {New Object() {"Down", 10, 1, 11, 1, 0}, New Object() {"Up", 10, 1, 9, 1, 0},
                                    New Object() {"End End", 10, 0, 10, 2, 0}, New Object() {"Home Home", 10, 2, 10, 0, 0},
-                                   New Object() {"Return", 10, 2, 11, 2, 0}, New Object() {"Next", 10, 1, 10, 1, 1}, New Object() {"Prior", 20, 1, 20, 1, -1}}
+                                   New Object() {"Return", 10, 2, 11, 2, 0}, New Object() {"Next", 10, 1, 10, 1, 1}, New Object() {"Prior", 20, 1, 20, 1, -1},
+                                   New Object() {"parenleft", 10, 1, 10, 1, 0}, New Object() {"End End", 10, 0, 10, 2, 0, "1"}}
         For Each make As Func(Of Control) In New Func(Of Control)() {Function() New NumericBox(), Function() New DateTimeBox(), Function() New FractionBox()}
             For Each c As Object() In cases
                 Dim t As New DataTable("T")
@@ -168,6 +198,7 @@ Public Class BoxTests
                 Dim grid As New DataGrid With {.Size = New Size(380, 250), .DataSource = t}
                 Dim box As Control = make()
                 box.SetBounds(100, 100, 80, 20)
+                If c.Length > 6 Then box.Controls(0).Text = CStr(c(6))
                 grid.Controls.Add(box)
                 Ui.Host(grid, Sub()
                                   grid.CurrentCell = New DataGridCell(CInt(c(1)), CInt(c(2)))
