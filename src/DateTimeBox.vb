@@ -85,7 +85,7 @@ Public Class DateTimeBox
 
     End Function
 
-    Private Sub NumericBox_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Leave
+    Private Sub DateTimeBox_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Leave
 
         Try
 

@@ -22,7 +22,7 @@ Partial Class DateTimeTextBox
         Me.components = New System.ComponentModel.Container()
         Me.tip = New System.Windows.Forms.ToolTip(Me.components)
         '
-        'StencilTextBox
+        'DateTimeTextBox
         '
         Me.ResumeLayout()
 

@@ -74,7 +74,7 @@ Public Class DateTimeTextBox
     ''' MaxLen is 10 for four-digit-year dates, 8 for two-digit-year dates and HH:MM:SS, and 5 for
     ''' HH:MM. The time branch runs last and overrides the 8 set by the Else.
     ''' </summary>
-    Private Sub StencilTextBox_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter
+    Private Sub DateTimeTextBox_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter
         Try
             If Me._Stencil = Stencils.DDMMYYYY Or Me._Stencil = Stencils.MMDDYYYY Or Me._Stencil = Stencils.YYYYMMDD Then
                 MaxLen = 10

@@ -121,7 +121,7 @@ Partial Public Class FractionBox
     ''' <summary>
     ''' Runs after focus has left and applies the move recorded in ProcessKeyPreview.
     ''' </summary>
-    Private Sub NumericBox_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Leave
+    Private Sub FractionBox_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Leave
         Try
             Dim column As Integer
             Dim row As Integer

@@ -13,7 +13,7 @@ Partial Public Class FractionTextBox
         MyBase.Dispose(disposing)
     End Sub
 
-    'Обязательно для поддержки конструктора форм Windows Forms
+    'Required by the Windows Form Designer
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.tip = New System.Windows.Forms.ToolTip(Me.components)

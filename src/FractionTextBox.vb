@@ -46,7 +46,7 @@ Partial Public Class FractionTextBox
         End Set
     End Property
 
-    Private Sub StencilTextBox_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter
+    Private Sub FractionTextBox_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter
         Try
             Dim i As Integer = 0
             MaxLen = 0
@@ -131,10 +131,10 @@ Partial Public Class FractionTextBox
         MyBase.OnKeyUp(e)
         ' Caret moves by keys do not raise TextChanged, so the position state is recomputed after
         ' every key.
-        StencilTextBox_TextChanged(Me, e)
+        FractionTextBox_TextChanged(Me, e)
     End Sub
 
-    Private Sub StencilTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
+    Private Sub FractionTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
         forNavigation = False
         Try
             ' DgtPos is the caret's offset inside its fraction. For "12/3" with the caret at 4,

@@ -115,9 +115,9 @@ Public Class NumericTextBox
 	End Sub
 	Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
 		MyBase.OnKeyUp(e)
-		NumericBox_TextChanged(Me, e)
+		NumericTextBox_TextChanged(Me, e)
 	End Sub
-	Private Sub NumericBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
+	Private Sub NumericTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
 		Try
 			If MinVal <> 0 Then
 				' Warns only once the text is as long as the minimum, so partial input such as
