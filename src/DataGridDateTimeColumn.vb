@@ -479,7 +479,7 @@ Public Class DataGridDateTimeColumn
             If .Visible Then
                 Me.DataGridTableStyle.DataGrid.Invalidate(originalBounds)
             End If
-            If Source.Current.Row.RowState = 1 Then
+            If Source.Current.Row.RowState = DataRowState.Detached Then
                 Do
                     Try
                         Source.EndCurrentEdit()

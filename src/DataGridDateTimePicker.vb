@@ -240,7 +240,7 @@ Public Class DataGridDateTimePicker
                 .Focus()
                 If .Visible Then DataGridTableStyle.DataGrid.Invalidate(_bounds)
 
-                If Source.Current.Row.RowState = 1 Then
+                If Source.Current.Row.RowState = DataRowState.Detached Then
 
                     Dim _done = False
                     While _done = False

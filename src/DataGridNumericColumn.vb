@@ -311,7 +311,7 @@ Public Class DataGridNumericColumn
             If .Visible Then
                 DataGridTableStyle.DataGrid.Invalidate(cBounds)
             End If
-            If Source.Current.Row.RowState = 1 Then
+            If Source.Current.Row.RowState = DataRowState.Detached Then
 Here:
                 Try
                     Source.EndCurrentEdit()

@@ -24,38 +24,36 @@ Public Class DateTimeBox
 
             ' A character message (&H102) holds a character, not a key: "(" is 40 like Down.
             If Me.box.forNavigation And m.Msg <> &H102 Then
-                ' WParam holds the virtual key code: 13 Enter, 27 Escape, 33/34 Page Up/Down, 35
-                ' End, 36 Home, 37–40 Left, Up, Right, Down.
                 Select Case m.WParam.ToInt32
-                    Case 13 : Me.Finalize()
+                    Case Keys.Enter : Me.Finalize()
                             Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
                             Dim MyDGC As DataGridCell = MyDG.CurrentCell
                             ' Enter moves right except on the last visible column. With 4 visible
                             ' columns, column 3 gives 3 + 1 = 4, so it moves down.
                             If MyDGC.ColumnNumber + 1 <> MyDG.VisibleColumnCount Then Me.Navigation = "RIGHT" Else Me.Navigation = "DOWN"
-                    Case 27 : Me.Finalize()
+                    Case Keys.Escape : Me.Finalize()
                             Me.Navigation = ""
-                    Case 33 : Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
+                    Case Keys.PageUp : Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
                             If MyDG.CurrentRowIndex > 0 Then Me.Finalize() : Me.Navigation = "PGUP"
-                    Case 34 : Me.Finalize()
+                    Case Keys.PageDown : Me.Finalize()
                             Me.Navigation = "PGDN"
                     ' End, Home and Left need two presses. The first arms edge at the end the key
                     ' moves to, and the second moves only if the caret is still there.
-                    Case 35 : If Me.edge = True Then
+                    Case Keys.End : If Me.edge = True Then
                                 Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
                                 Dim MyDGC As DataGridCell = MyDG.CurrentCell
                                 If MyDGC.ColumnNumber + 1 <> MyDG.VisibleColumnCount And Me.box.SelectionStart >= Me.box.TextLength Then Me.Finalize() : Me.Navigation = "END"
                             Else
                                 If Me.box.SelectionStart >= Me.box.TextLength Then Me.edge = True
                             End If
-                    Case 36 : If Me.edge = True Then
+                    Case Keys.Home : If Me.edge = True Then
                                 Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
                                 Dim MyDGC As DataGridCell = MyDG.CurrentCell
                                 If MyDGC.ColumnNumber > 0 And Me.box.SelectionStart = 0 Then Me.Finalize() : Me.Navigation = "HOME"
                             Else
                                 If Me.box.SelectionStart = 0 Then Me.edge = True
                             End If
-                    Case 37 : If Me.edge = True Then
+                    Case Keys.Left : If Me.edge = True Then
                                 Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
                                 Dim MyDGC As DataGridCell = MyDG.CurrentCell
                                 If MyDGC.ColumnNumber > 0 And Me.box.SelectionStart = 0 Then Me.Finalize() : Me.Navigation = "LEFT"
@@ -63,17 +61,17 @@ Public Class DateTimeBox
                             Else
                                 If Me.box.SelectionStart = 0 Then Me.edge = True
                             End If
-                    Case 38 : Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
+                    Case Keys.Up : Dim MyDG As DataGrid = DirectCast(Me.Parent, DataGrid)
                             If MyDG.CurrentRowIndex > 0 Then Me.Finalize() : Me.Navigation = "UP"
                     ' Right works the same way, but it arms only when the caret is already past
                     ' the last character.
-                    Case 39 : If Me.edge = True Then
+                    Case Keys.Right : If Me.edge = True Then
                                 If Me.box.SelectionStart >= Me.box.TextLength Then Me.Finalize() : Me.Navigation = "RIGHT"
                                 Me.edge = False
                             Else
                                 If Me.box.SelectionStart >= Me.box.TextLength Then Me.edge = True
                             End If
-                    Case 40 : Me.Finalize()
+                    Case Keys.Down : Me.Finalize()
                             Me.Navigation = "DOWN"
                 End Select
             End If

@@ -264,8 +264,8 @@ Partial Public Class FractionTextBox
         End Try
 
 
-        If Pass Or e.KeyChar = DelimitChar Or e.KeyChar = Chr(8) Then
-            If e.KeyChar <> Chr(8) Then
+        If Pass Or e.KeyChar = DelimitChar Or e.KeyChar = vbBack Then
+            If e.KeyChar <> vbBack Then
                 tip.SetToolTip(Me, "")
                 If e.KeyChar <> DelimitChar Then
                     ' A full value refuses further characters unless all of it is selected and
@@ -320,7 +320,7 @@ Partial Public Class FractionTextBox
                         End If
                     End If
                 End If 'end of the current caret position is not end
-            Else 'else of e.keychar = 8
+            Else 'else of e.KeyChar = vbBack
                 e.Handled = False
                 ' When the last character is a delimiter, backspace moves back into the previous
                 ' fraction. The TextBox performs the deletion itself, and the TextChanged handler
