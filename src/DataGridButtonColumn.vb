@@ -396,7 +396,7 @@ Public Class DataGridButtonColumn
 
     Private Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, ByVal Text As String, _
           ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
-        Dim rtTb As RectangleF = CType(TextBounds, RectangleF)
+        Dim rtTb As RectangleF = TextBounds
 
         Dim sf As New StringFormat
         If AlignToRight Then sf.FormatFlags = StringFormatFlags.DirectionRightToLeft

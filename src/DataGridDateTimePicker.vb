@@ -248,10 +248,10 @@ Public Class DataGridDateTimePicker
                             Source.EndCurrentEdit()
                             _done = True
                         Catch ex As NoNullAllowedException
-                            Dim _s As String = CType(ex, Exception).Message.Substring(InStr(CType(ex, Exception).Message, "'"))
+                            Dim _s As String = ex.Message.Substring(InStr(ex.Message, "'"))
                             _s = Mid(_s, 1, InStr(_s, "'") - 1)
                             Dim _type As System.Type
-                            If DataSourceType = "DataSet" Then _type = CType(CType(Source.List, DataView).Table.Columns(_s).DataType, System.Type) Else _type = CType(DataGridTableStyle.DataGrid.DataSource.Columns(_s).DataType, System.Type)
+                            If DataSourceType = "DataSet" Then _type = CType(Source.List, DataView).Table.Columns(_s).DataType Else _type = DataGridTableStyle.DataGrid.DataSource.Columns(_s).DataType
                             Dim _xx As Integer = DataGridComboBoxColumn.ColumnDataType(Mid(_type.ToString, 8))
 
                             Dim _value As Object
@@ -270,7 +270,7 @@ Public Class DataGridDateTimePicker
                             End If
                             CType(Source.Current, System.Data.DataRowView).Row(_s) = _value
                         Catch ex As ConstraintException
-                            Dim _s As String = CType(ex, Exception).Message.Substring(InStr(CType(ex, Exception).Message, "'"))
+                            Dim _s As String = ex.Message.Substring(InStr(ex.Message, "'"))
                             _s = Mid(_s, 1, InStr(_s, "'") - 1)
                             MessageBox.Show("Column '" & _s & "' is constrained to be unique!", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Exit Sub

@@ -462,7 +462,7 @@ Here:
     End Sub
     Private Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, ByVal Text As String, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
         Dim rect As Rectangle = TextBounds
-        Dim bounds As RectangleF = CType(rect, RectangleF)
+        Dim bounds As RectangleF = rect
         Dim format As New StringFormat()
         If AlignToRight Then
             format.FormatFlags = StringFormatFlags.DirectionRightToLeft
@@ -475,7 +475,7 @@ Here:
             Case HorizontalAlignment.Center
                 format.Alignment = StringAlignment.Center
         End Select
-        format.FormatFlags = format.FormatFlags Or (CType(StringFormatFlags.NoWrap, StringFormatFlags))
+        format.FormatFlags = format.FormatFlags Or StringFormatFlags.NoWrap
         g.FillRectangle(BackBrush, rect)
         rect.Offset(0, yMargin)
         rect.Height -= yMargin

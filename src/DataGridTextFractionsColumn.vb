@@ -589,7 +589,7 @@ ll:
     Private Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, ByVal Text As String, ByVal BackBrush As Brush, ByVal ForeBrush As Brush, ByVal AlignToRight As Boolean)
 
         Dim EntirePaint As Rectangle = TextBounds
-        Dim PaintRectangle As RectangleF = CType(EntirePaint, RectangleF)
+        Dim PaintRectangle As RectangleF = EntirePaint
 
         ' Text Alignment
         Dim sf As StringFormat = New StringFormat()

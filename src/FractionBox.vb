@@ -31,7 +31,7 @@ Partial Public Class FractionBox
             If box.forNavigation = True And m.Msg <> &H102 Then
 
                 Dim cell As DataGridCell
-                Select Case CType(m.WParam, IntPtr).ToInt32()
+                Select Case m.WParam.ToInt32()
 
                     Case Keys.Enter
                         MyBase.Finalize()

@@ -21,7 +21,7 @@ Public Class NumericBox
 			' message (&H102) holds a character, not a key: "(" is 40 like Down.
 			If box.forNavigation = True And m.Msg <> &H102 Then
 				Select Case m.WParam.ToInt32
-					Case CInt(Keys.Enter)
+					Case Keys.Enter
 						Finalize()
 						Dim g As System.Windows.Forms.DataGrid = DirectCast(Me.Parent, System.Windows.Forms.DataGrid)
 						Dim c As System.Windows.Forms.DataGridCell
@@ -32,20 +32,20 @@ Public Class NumericBox
 						Else
 							Navigation = "DOWN"
 						End If
-					Case CInt(Keys.Escape)
+					Case Keys.Escape
 						Finalize()
 						Navigation = ""
-					Case CInt(Keys.PageUp)
+					Case Keys.PageUp
 						Dim g As System.Windows.Forms.DataGrid = DirectCast(Me.Parent, System.Windows.Forms.DataGrid)
 						' On the top row PageUp records no move.
 						If g.CurrentRowIndex > 0 Then
 							Finalize()
 							Navigation = "PGUP"
 						End If
-					Case CInt(Keys.PageDown)
+					Case Keys.PageDown
 						Finalize()
 						Navigation = "PGDN"
-					Case CInt(Keys.End)
+					Case Keys.End
 						' Home, End, Left and Right need two presses at the text edge: the
 						' first sets edge, the second moves.
 						If edge = True Then
@@ -61,7 +61,7 @@ Public Class NumericBox
 								edge = True
 							End If
 						End If
-					Case CInt(Keys.Home)
+					Case Keys.Home
 						If edge = True Then
 							Dim g As System.Windows.Forms.DataGrid = DirectCast(Me.Parent, System.Windows.Forms.DataGrid)
 							Dim c As System.Windows.Forms.DataGridCell = g.CurrentCell
@@ -74,7 +74,7 @@ Public Class NumericBox
 								edge = True
 							End If
 						End If
-					Case CInt(Keys.Left)
+					Case Keys.Left
 						If edge = True Then
 							Dim g As System.Windows.Forms.DataGrid = DirectCast(Me.Parent, System.Windows.Forms.DataGrid)
 							Dim c As System.Windows.Forms.DataGridCell = g.CurrentCell
@@ -88,13 +88,13 @@ Public Class NumericBox
 								edge = True
 							End If
 						End If
-					Case CInt(Keys.Up)
+					Case Keys.Up
 						Dim g As System.Windows.Forms.DataGrid = DirectCast(Me.Parent, System.Windows.Forms.DataGrid)
 						If g.CurrentRowIndex > 0 Then
 							Finalize()
 							Navigation = "UP"
 						End If
-					Case CInt(Keys.Right)
+					Case Keys.Right
 						If edge = True Then
 							If box.SelectionStart >= box.TextLength Then
 								Finalize()
@@ -106,7 +106,7 @@ Public Class NumericBox
 								edge = True
 							End If
 						End If
-					Case CInt(Keys.Down)
+					Case Keys.Down
 						Finalize()
 						Navigation = "DOWN"
 				End Select

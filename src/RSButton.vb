@@ -10,7 +10,7 @@ Public Class RSButton
 
     Protected Overrides Function ProcessKeyMessage(ByRef m As Message) As Boolean
         ' Overwritten by every key message, so only the latest WParam remains.
-        PreProcessKey = CType(m.WParam, System.IntPtr).ToInt32
+        PreProcessKey = m.WParam.ToInt32
         Return MyBase.ProcessKeyMessage(m)
     End Function
 End Class
