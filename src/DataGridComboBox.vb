@@ -85,7 +85,6 @@ Public Class DataGridComboBox
         Dim CurVal As String
         Dim PosVal As Integer
         Dim IsPresent As Boolean
-        Dim j As Integer
 
         With Box
             CurVal = .Text
@@ -169,16 +168,14 @@ Public Class DataGridComboBox
                 ' On a virtual screen under 550 pixels tall, the list height is half the screen
                 ' less 50, so 500 gives 200.
                 If bounds.Height < 550 Then
-                    Dim area As Rectangle = SystemInformation.VirtualScreen
-                    h = CInt(area.Height / 2 - 50)
+                    h = CInt(bounds.Height / 2 - 50)
                 End If
                 Dim pDG As Point = BOX.Location
                 ' This is the screen Y of the box's top edge plus its height, which places the
                 ' list just below the box.
                 .Top = BOX.PointToScreen(pDG).Y - BOX.Top + BOX.Height
-                Dim bounds2 As Rectangle = SystemInformation.VirtualScreen
                 ' If the room below is h or less, the list opens above the box instead.
-                If bounds2.Height - .Top <= h Then
+                If bounds.Height - .Top <= h Then
                     .Top = BOX.PointToScreen(pDG).Y - BOX.Top - h
                 End If
                 .Left = BOX.PointToScreen(pDG).X - BOX.Left

@@ -180,7 +180,7 @@ Public Class DataGridDateTimeColumn
                 newValue = Convert.DBNull
             Else
                 Try
-                    Dim typ As Type, DTi As DateTime, DTR As DateTime
+                    Dim typ As Type, DTi As DateTime
                     If DataSourceType = "DataSet" Then
                         typ = CType(DataSource.List, DataView).Table.Columns(Me.MappingName).DataType
                     Else
@@ -204,7 +204,6 @@ Public Class DataGridDateTimeColumn
                                                            DTT.Minute,
                                                            DTT.Second,
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.DDMMYYYY
                                     DTi = New DateTime(
                                                            CInt(Me.txtBox.box.Text.Substring(6, 4)),
@@ -214,7 +213,6 @@ Public Class DataGridDateTimeColumn
                                                            DTT.Minute,
                                                            DTT.Second,
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.MMDDYY
                                     DTi = New DateTime(
                                                            CInt(CInt(Me.txtBox.box.Text.Substring(6, 2)) + IIf(CInt(Me.txtBox.box.Text.Substring(6, 2)) > 29, 1900, 2000)),
@@ -224,7 +222,6 @@ Public Class DataGridDateTimeColumn
                                                            DTT.Minute,
                                                            DTT.Second,
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.MMDDYYYY
                                     DTi = New DateTime(
                                                            CInt(Me.txtBox.box.Text.Substring(6)),
@@ -234,7 +231,6 @@ Public Class DataGridDateTimeColumn
                                                            DTT.Minute,
                                                            DTT.Second,
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.YYYYMMDD
                                     DTi = New DateTime(
                                                            CInt(Me.txtBox.box.Text.Substring(0, 4)),
@@ -244,7 +240,6 @@ Public Class DataGridDateTimeColumn
                                                            DTT.Minute,
                                                            DTT.Second,
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.HHMM12
                                     DTi = New DateTime(
                                                            DTT.Year,
@@ -254,7 +249,6 @@ Public Class DataGridDateTimeColumn
                                                            CInt(Me.txtBox.box.Text.Substring(3, 2)),
                                                            DTT.Second,
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.HHMM24
                                     DTi = New DateTime(
                                                            DTT.Year,
@@ -264,7 +258,6 @@ Public Class DataGridDateTimeColumn
                                                            CInt(Me.txtBox.box.Text.Substring(3, 2)),
                                                            DTT.Second,
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.HHMMSS12
                                     DTi = New DateTime(DTT.Year,
                                                            DTT.Month,
@@ -273,7 +266,6 @@ Public Class DataGridDateTimeColumn
                                                            CInt(Me.txtBox.box.Text.Substring(3, 2)),
                                                            CInt(Me.txtBox.box.Text.Substring(6)),
                                                            DTT.Millisecond)
-                                    DTR = DTi
                                 Case DateTimeTextBox.Stencils.HHMMSS24
                                     DTi = New DateTime(
                                                            DTT.Year,
@@ -283,13 +275,11 @@ Public Class DataGridDateTimeColumn
                                                            CInt(Me.txtBox.box.Text.Substring(3, 2)),
                                                            CInt(Me.txtBox.box.Text.Substring(6)),
                                                            DTT.Millisecond)
-                                    DTR = DTi
                             End Select
-                            newValue = DTR
+                            newValue = DTi
                         Else
-                            Dim ty As Object
-                            ty = Activator.CreateInstance(typ)
-                            ty = Convert.ChangeType(newValue, typ)
+                            Activator.CreateInstance(typ)
+                            Convert.ChangeType(newValue, typ)
                         End If
                     End If
                 Catch ex As Exception
@@ -424,11 +414,7 @@ Public Class DataGridDateTimeColumn
                 If typ.ToString = "System.DateTime" And (GetColumnValueAtRow(Source, Rownum) IsNot DBNull.Value Or (GetColumnValueAtRow(Source, Rownum) Is DBNull.Value And Me.txtBox.box.DefaultValue IsNot Nothing)) Then
                     Dim DTB As DateTime
                     If GetColumnValueAtRow(Source, Rownum) Is DBNull.Value Then
-                        If Me.txtBox.box.DefaultValue.GetType.ToString = "System.DateTime" Then
-                            DTB = Me.txtBox.box.DefaultValue
-                        Else
-                            DTB = Me.txtBox.box.DefaultValue
-                        End If
+                        DTB = Me.txtBox.box.DefaultValue
                     Else
                         DTB = CDate(GetColumnValueAtRow(Source, Rownum))
                     End If
@@ -519,8 +505,7 @@ Public Class DataGridDateTimeColumn
                 Loop
                 Dim dgr As DataGrid = CType(.Parent, DataGrid)
                 dgr.Update()
-                Dim i As Int32 = Source.Position
-                dgr.CurrentCell = New DataGridCell(i, dgr.CurrentCell.ColumnNumber)
+                dgr.CurrentCell = New DataGridCell(Source.Position, dgr.CurrentCell.ColumnNumber)
                 Me.txtBox.box.Text = CurVal
             End If
         End With

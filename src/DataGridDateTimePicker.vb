@@ -280,8 +280,7 @@ Public Class DataGridDateTimePicker
                     Dim dataGrid As DataGrid = CType(.Parent, DataGrid)
                     dataGrid.Update()
 
-                    Dim colNum As Integer = dataGrid.CurrentCell.ColumnNumber
-                    dataGrid.CurrentCell = New DataGridCell(Source.Position, colNum)
+                    dataGrid.CurrentCell = New DataGridCell(Source.Position, dataGrid.CurrentCell.ColumnNumber)
                 End If
 
             End With

@@ -31,16 +31,14 @@ Public Class DataGridMemoColumn
         Try
             Dim form1 As New frmMemoBox
             form1.Text = Caption
-            Dim s As String
             Dim rowVal As Object
             Try
                 form1.rchtbMemo.Text = GetText(GetColumnValueAtRow(DataSource, SourceRowNum))
             Catch ex As FormatException
             End Try
             form1.ShowDialog()
-            s = Replace(form1.rchtbMemo.Text, "'", "’")
+            rowVal = Replace(form1.rchtbMemo.Text, "'", "’")
             form1.Dispose()
-            rowVal = s
             If NullText.Equals(rowVal) Then
                 rowVal = System.Convert.DBNull
             End If
@@ -314,8 +312,7 @@ Public Class DataGridMemoColumn
         Dim sf As StringFormat
 
         ' Don't take the border into account:
-        Dim rect1 As New Rectangle
-        rect1 = TextBounds
+        Dim rect1 As Rectangle = TextBounds
         Dim rectF1 As RectangleF = rect1
 
         ' Draw the text:

@@ -172,9 +172,8 @@ Public Class DataGridNumericColumn
                         ColumnType = DataGridTableStyle.DataGrid.DataSource.Columns(MappingName).DataType
                     End If
                     If Not ColumnType.ToString = "System.String" Then
-                        Dim oj As Object
-                        oj = Activator.CreateInstance(ColumnType)
-                        oj = Convert.ChangeType(NewValue, ColumnType)
+                        Activator.CreateInstance(ColumnType)
+                        Convert.ChangeType(NewValue, ColumnType)
                     End If
                 Catch ex1 As Exception
                     NewValue = GetColumnValueAtRow(DataSource, RowNum)
@@ -350,10 +349,7 @@ Here:
                 End Try
                 Dim dgrid As DataGrid = .Parent
                 dgrid.Update()
-                Dim i As Integer = Source.Position
-                Dim currentCell As DataGridCell = dgrid.CurrentCell
-                Dim DgCurrentCell As DataGridCell = New DataGridCell(i, currentCell.ColumnNumber)
-                dgrid.CurrentCell = DgCurrentCell
+                dgrid.CurrentCell = New DataGridCell(Source.Position, dgrid.CurrentCell.ColumnNumber)
                 If .box.DefaultValue <> 0.0 Then
                     .box.Text = CType(.box.DefaultValue, String)
                 End If

@@ -310,8 +310,7 @@ Public Class DataGridTextFractionsColumn
                 Exit Sub
             End If
 
-            Dim tb As FractionBox = txtBox
-            tb.box.Text = String.Empty
+            txtBox.box.Text = String.Empty
 
             ' keep the original size of displayed cell
             Dim oldrect As Rectangle = Bounds
@@ -320,43 +319,42 @@ Public Class DataGridTextFractionsColumn
                 Bounds.Offset(xMargin, yMargin)
                 Bounds.Width = Bounds.Width - xMargin * 2
                 Bounds.Height = Bounds.Height - yMargin
-                tb.Visible = True
-                tb.box.Visible = True
-                tb.Bounds = Bounds
+                txtBox.Visible = True
+                txtBox.box.Visible = True
+                txtBox.Bounds = Bounds
             Else
-                tb.Visible = False
-                tb.Bounds = oldrect
+                txtBox.Visible = False
+                txtBox.Bounds = oldrect
             End If
 
-            tb.Bounds = Bounds
+            txtBox.Bounds = Bounds
 
             Try
-                tb.box.Text = GetText(GetColumnValueAtRow(Source, Rownum)).ToString()
-                If tb.box.Text = String.Empty Then
-                    tb.box.Text = " "
-                    tb.box.Text = String.Empty
+                txtBox.box.Text = GetText(GetColumnValueAtRow(Source, Rownum)).ToString()
+                If txtBox.box.Text = String.Empty Then
+                    txtBox.box.Text = " "
+                    txtBox.box.Text = String.Empty
                 End If
             Catch ex As FormatException
 
             End Try
-            CurVal = tb.box.Text
+            CurVal = txtBox.box.Text
             OldVal = CurVal
             If Not (InstantText Is Nothing) Then
-                tb.box.Text = InstantText
+                txtBox.box.Text = InstantText
             End If
 
-            tb.box.RightToLeft = DataGridTableStyle.DataGrid.RightToLeft
-            tb.box.Focus()
-            tb.box.SelectAll()
+            txtBox.box.RightToLeft = DataGridTableStyle.DataGrid.RightToLeft
+            txtBox.box.Focus()
+            txtBox.box.SelectAll()
 
             Dim dg As DataGrid
 
-            If tb.Visible Then
+            If txtBox.Visible Then
                 DataGridTableStyle.DataGrid.Invalidate(oldrect)
             End If
 
             If Source.Current.Row.RowState = DataRowState.Detached Then
-                Dim et As DataRow
                 Do
                     Try
                         Source.EndCurrentEdit()
@@ -384,8 +382,7 @@ Public Class DataGridTextFractionsColumn
                         ElseIf df > 5 Then
                             ch = "Null"
                         End If
-                        et = CType(Source.Current, DataRowView).Row
-                        et(g1) = ch
+                        CType(Source.Current, DataRowView).Row(g1) = ch
                         GoTo ll
                     Catch ex2 As Data.ConstraintException
                         Dim g1 As String = ex2.Message.Substring(InStr(ex2.Message, "'"))
@@ -397,15 +394,10 @@ Public Class DataGridTextFractionsColumn
 ll:
                 Loop
 
-                dg = tb.Parent
+                dg = txtBox.Parent
                 dg.Update()
-                Dim t As Integer = Source.Position
-                Dim cc As DataGridCell = dg.CurrentCell
-                Dim ss As DataGridCell = New DataGridCell(t, cc.ColumnNumber)
-                Dim ds As DataGridCell = ss
-                dg.CurrentCell = ds
+                dg.CurrentCell = New DataGridCell(Source.Position, dg.CurrentCell.ColumnNumber)
             End If
-            tb = Nothing
             InEdit = True
         End If
 

@@ -364,8 +364,7 @@ Partial Public Class frmDG
             ' grid end any edit on that row before the form closes. Row is read before the move,
             ' so ReturnRow still gets the picked row even though the current cell ends up
             ' elsewhere.
-            Dim xCell As DataGridCell = New DataGridCell(Row + IIf(Row = 0, 1, -1), DataGrid1.CurrentCell.ColumnNumber)
-            DataGrid1.CurrentCell = xCell
+            DataGrid1.CurrentCell = New DataGridCell(Row + IIf(Row = 0, 1, -1), DataGrid1.CurrentCell.ColumnNumber)
         Catch ex As Exception
         End Try
         ReturnRow = Row
@@ -399,13 +398,11 @@ Partial Public Class frmDG
 
     'Convert String to Image
     Private Function StringImage(ByVal ImgStr As String) As Image
-        Dim Buffer As System.Text.Encoding = System.Text.Encoding.Default
         Dim retbtemp() As Byte
-        ReDim retbtemp(ImgStr.Length - 1)
         ' The image bytes rely on Chr and Encoding.Default using the same code page, so each
         ' character turns back into the byte it was built from. A code page that does not map
         ' every value 0 to 255 one-to-one would corrupt the images.
-        retbtemp = Buffer.GetBytes(ImgStr.ToCharArray)
+        retbtemp = System.Text.Encoding.Default.GetBytes(ImgStr.ToCharArray)
         ' GDI+ needs the stream behind Image.FromStream to stay open for the image's lifetime; the
         ' MemoryStream is not disposed here.
         StringImage = Image.FromStream(New System.IO.MemoryStream(retbtemp))
