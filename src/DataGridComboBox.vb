@@ -188,12 +188,12 @@ Public Class DataGridComboBox
                 .StartRow = r
                 .ShowDialog()
                 If ChildFields(0) <> "" Then
-                    Dim ch As DataRowCollection
+                    Dim changedRows As DataRowCollection
                     Try
                         ' GetChanges returns Nothing when there are no changes, so .Rows throws
                         ' and the empty Catch skips the copy.
-                        ch = Tbl.GetChanges.Rows
-                        If ch.Count > 0 Then
+                        changedRows = Tbl.GetChanges.Rows
+                        If changedRows.Count > 0 Then
                             Tbl.AcceptChanges()
                             ' The box's parent must be a DataGrid bound to a DataSet. Master
                             ' values come from the row current in the grid, as it is sorted.

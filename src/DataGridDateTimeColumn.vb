@@ -143,8 +143,8 @@ Public Class DataGridDateTimeColumn
         With Me.txtBox
             .Visible = False
             Try
-                Dim dd As New DataGridTableStyle
-                .Size = New Size(dd.PreferredColumnWidth, dd.PreferredRowHeight)
+                Dim ts As New DataGridTableStyle
+                .Size = New Size(ts.PreferredColumnWidth, ts.PreferredRowHeight)
                 Try
                     If DefaultValue.GetType.ToString = "System.DateTime" Then .box.DefaultValue = DefaultValue
                 Catch ex As Exception
@@ -470,13 +470,13 @@ Public Class DataGridDateTimeColumn
                     Try
                         Source.EndCurrentEdit()
                     Catch ex As NoNullAllowedException
-                        Dim st As String = ex.Message.Substring(InStr(ex.Message, "'"))
-                        st = Mid(st, 1, InStr(st, "'") - 1)
+                        Dim colName As String = ex.Message.Substring(InStr(ex.Message, "'"))
+                        colName = Mid(colName, 1, InStr(colName, "'") - 1)
                         Dim typ As Type
                         If DataSourceType = "DataSet" Then
-                            typ = CType(Source.List, DataView).Table.Columns(st).DataType
+                            typ = CType(Source.List, DataView).Table.Columns(colName).DataType
                         Else
-                            typ = Me.DataGridTableStyle.DataGrid.DataSource.Columns(st).DataType
+                            typ = Me.DataGridTableStyle.DataGrid.DataSource.Columns(colName).DataType
                         End If
                         Dim selectedType As Int32 = DataGridComboBoxColumn.ColumnDataType(Mid(typ.ToString, 8))
                         Dim selectValue As Object
@@ -493,12 +493,12 @@ Public Class DataGridDateTimeColumn
                         ElseIf selectedType > 5 Then
                             selectValue = "Null"
                         End If
-                        CType(Source.Current, System.Data.DataRowView).Row(st) = selectValue
+                        CType(Source.Current, System.Data.DataRowView).Row(colName) = selectValue
                         Continue Do
                     Catch ex As System.Data.ConstraintException
-                        Dim st As String = ex.Message.Substring(InStr(ex.Message, "'"))
-                        st = Mid(st, 1, InStr(st, "'") - 1)
-                        MessageBox.Show("Column '" & st & "' is constrained to be unique!", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Dim colName As String = ex.Message.Substring(InStr(ex.Message, "'"))
+                        colName = Mid(colName, 1, InStr(colName, "'") - 1)
+                        MessageBox.Show("Column '" & colName & "' is constrained to be unique!", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     End Try
                     Exit Do
@@ -517,13 +517,13 @@ Public Class DataGridDateTimeColumn
     End Function
 
     Protected Overrides Function GetPreferredHeight(ByVal g As Graphics, ByVal Value As Object) As Integer
-        Dim srt As String, nom1 As Integer = 0, nom2 As Integer = 0
-        srt = GetText(Value)
-        Do While nom1 <> -1
-            nom1 = srt.IndexOf(vbCrLf, Math.Min(nom1 + 1, srt.Length))
-            nom2 += 1
+        Dim strValue As String, index As Integer = 0, count As Integer = 0
+        strValue = GetText(Value)
+        Do While index <> -1
+            index = strValue.IndexOf(vbCrLf, Math.Min(index + 1, strValue.Length))
+            count += 1
         Loop
-        Return Me.DataGridTableStyle.DataGrid.Font.Height * nom2 + Me.yMargin
+        Return Me.DataGridTableStyle.DataGrid.Font.Height * count + Me.yMargin
     End Function
 
     Protected Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal Value As Object) As Size

@@ -42,8 +42,8 @@ Public Class DataGridDateTimePicker
         ''Set control defaults
         With picker
             .Visible = False
-            Dim _temp As New DataGridTableStyle
-            .Size = New Size(_temp.PreferredColumnWidth, _temp.PreferredRowHeight)
+            Dim _tableStyle As New DataGridTableStyle
+            .Size = New Size(_tableStyle.PreferredColumnWidth, _tableStyle.PreferredRowHeight)
         End With
     End Sub
 
@@ -248,31 +248,31 @@ Public Class DataGridDateTimePicker
                             Source.EndCurrentEdit()
                             _done = True
                         Catch ex As NoNullAllowedException
-                            Dim _s As String = ex.Message.Substring(InStr(ex.Message, "'"))
-                            _s = Mid(_s, 1, InStr(_s, "'") - 1)
+                            Dim _colName As String = ex.Message.Substring(InStr(ex.Message, "'"))
+                            _colName = Mid(_colName, 1, InStr(_colName, "'") - 1)
                             Dim _type As System.Type
-                            If DataSourceType = "DataSet" Then _type = CType(Source.List, DataView).Table.Columns(_s).DataType Else _type = DataGridTableStyle.DataGrid.DataSource.Columns(_s).DataType
-                            Dim _xx As Integer = DataGridComboBoxColumn.ColumnDataType(Mid(_type.ToString, 8))
+                            If DataSourceType = "DataSet" Then _type = CType(Source.List, DataView).Table.Columns(_colName).DataType Else _type = DataGridTableStyle.DataGrid.DataSource.Columns(_colName).DataType
+                            Dim _typeCode As Integer = DataGridComboBoxColumn.ColumnDataType(Mid(_type.ToString, 8))
 
                             Dim _value As Object
-                            If _xx < 2 Then
+                            If _typeCode < 2 Then
                                 _value = " "
-                            ElseIf _xx = 2 Then
+                            ElseIf _typeCode = 2 Then
                                 _value = Now
-                            ElseIf _xx = 3 Then
+                            ElseIf _typeCode = 3 Then
                                 _value = 0
-                            ElseIf _xx = 4 Then
+                            ElseIf _typeCode = 4 Then
                                 _value = "Null"
-                            ElseIf _xx = 5 Then
+                            ElseIf _typeCode = 5 Then
                                 _value = False
-                            ElseIf _xx > 5 Then
+                            ElseIf _typeCode > 5 Then
                                 _value = "Null"
                             End If
-                            CType(Source.Current, System.Data.DataRowView).Row(_s) = _value
+                            CType(Source.Current, System.Data.DataRowView).Row(_colName) = _value
                         Catch ex As ConstraintException
-                            Dim _s As String = ex.Message.Substring(InStr(ex.Message, "'"))
-                            _s = Mid(_s, 1, InStr(_s, "'") - 1)
-                            MessageBox.Show("Column '" & _s & "' is constrained to be unique!", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Dim _colName As String = ex.Message.Substring(InStr(ex.Message, "'"))
+                            _colName = Mid(_colName, 1, InStr(_colName, "'") - 1)
+                            MessageBox.Show("Column '" & _colName & "' is constrained to be unique!", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Exit Sub
                         End Try
                     End While
@@ -313,10 +313,10 @@ Public Class DataGridDateTimePicker
         'ideal dimensions to display the specified code. 
 
         'Make the column wide enough to display everything.
-        Dim _tempSum As Size = System.Drawing.Size.Ceiling(g.MeasureString(GetText(Value), DataGridTableStyle.DataGrid.Font))
-        _tempSum.Width += (xMargin * 2 + DataGridTableGridLineWidth)
-        _tempSum.Height += yMargin
-        Return _tempSum
+        Dim _size As Size = System.Drawing.Size.Ceiling(g.MeasureString(GetText(Value), DataGridTableStyle.DataGrid.Font))
+        _size.Width += (xMargin * 2 + DataGridTableGridLineWidth)
+        _size.Height += yMargin
+        Return _size
 
     End Function
 

@@ -29,16 +29,16 @@ Public Class DataGridMemoColumn
     Private InEdit As Boolean = False
     Private Sub Btn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Btn.Click
         Try
-            Dim form1 As New frmMemoBox
-            form1.Text = Caption
+            Dim memoForm As New frmMemoBox
+            memoForm.Text = Caption
             Dim rowVal As Object
             Try
-                form1.rchtbMemo.Text = GetText(GetColumnValueAtRow(DataSource, SourceRowNum))
+                memoForm.rchtbMemo.Text = GetText(GetColumnValueAtRow(DataSource, SourceRowNum))
             Catch ex As FormatException
             End Try
-            form1.ShowDialog()
-            rowVal = Replace(form1.rchtbMemo.Text, "'", "’")
-            form1.Dispose()
+            memoForm.ShowDialog()
+            rowVal = Replace(memoForm.rchtbMemo.Text, "'", "’")
+            memoForm.Dispose()
             If NullText.Equals(rowVal) Then
                 rowVal = System.Convert.DBNull
             End If

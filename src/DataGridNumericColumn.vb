@@ -311,7 +311,7 @@ Public Class DataGridNumericColumn
                 DataGridTableStyle.DataGrid.Invalidate(cBounds)
             End If
             If Source.Current.Row.RowState = DataRowState.Detached Then
-Here:
+Retry:
                 Try
                     Source.EndCurrentEdit()
                 Catch ex As System.Data.NoNullAllowedException
@@ -339,7 +339,7 @@ Here:
                         Value = "Null"
                     End If
                     CType(Source.Current, System.Data.DataRowView).Row.Item(ErrColName) = Value
-                    GoTo Here
+                    GoTo Retry
                 Catch ex As System.Data.ConstraintException
                     Dim ErrColName As String = ex.Message.Substring(InStr(ex.Message, "'"))
                     ErrColName = Mid(ErrColName, 1, InStr(ErrColName, "'") - 1)

@@ -359,39 +359,39 @@ Public Class DataGridTextFractionsColumn
                     Try
                         Source.EndCurrentEdit()
                     Catch ex As System.Data.NoNullAllowedException
-                        Dim g1 As String = ex.Message.Substring(InStr(ex.Message, "'"))
-                        g1 = Mid(g1, 1, InStr(g1, "'") - 1)
-                        Dim dstype As Type
+                        Dim colName As String = ex.Message.Substring(InStr(ex.Message, "'"))
+                        colName = Mid(colName, 1, InStr(colName, "'") - 1)
+                        Dim colType As Type
                         If DataSourceType = "DataSet" Then
-                            dstype = CType(Source.List, DataView).Table.Columns(g1).DataType
+                            colType = CType(Source.List, DataView).Table.Columns(colName).DataType
                         Else
-                            dstype = DataGridTableStyle.DataGrid.DataSource.Columns(g1).DataType
+                            colType = DataGridTableStyle.DataGrid.DataSource.Columns(colName).DataType
                         End If
-                        Dim df As Integer = DataGridComboBoxColumn.ColumnDataType(Mid(dstype.ToString, 8))
-                        Dim ch As Object
-                        If df < 2 Then
-                            ch = " "
-                        ElseIf df = 2 Then
-                            ch = Now
-                        ElseIf df = 3 Then
-                            ch = 0
-                        ElseIf df = 4 Then
-                            ch = "Null"
-                        ElseIf df = 5 Then
-                            ch = False
-                        ElseIf df > 5 Then
-                            ch = "Null"
+                        Dim typeCode As Integer = DataGridComboBoxColumn.ColumnDataType(Mid(colType.ToString, 8))
+                        Dim defaultValue As Object
+                        If typeCode < 2 Then
+                            defaultValue = " "
+                        ElseIf typeCode = 2 Then
+                            defaultValue = Now
+                        ElseIf typeCode = 3 Then
+                            defaultValue = 0
+                        ElseIf typeCode = 4 Then
+                            defaultValue = "Null"
+                        ElseIf typeCode = 5 Then
+                            defaultValue = False
+                        ElseIf typeCode > 5 Then
+                            defaultValue = "Null"
                         End If
-                        CType(Source.Current, DataRowView).Row(g1) = ch
-                        GoTo ll
+                        CType(Source.Current, DataRowView).Row(colName) = defaultValue
+                        GoTo NextTry
                     Catch ex2 As Data.ConstraintException
-                        Dim g1 As String = ex2.Message.Substring(InStr(ex2.Message, "'"))
-                        g1 = Mid(g1, 1, InStr(g1, "'") - 1)
-                        MessageBox.Show("Column '" & g1 & "' is constrained to be unique!", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Dim colName As String = ex2.Message.Substring(InStr(ex2.Message, "'"))
+                        colName = Mid(colName, 1, InStr(colName, "'") - 1)
+                        MessageBox.Show("Column '" & colName & "' is constrained to be unique!", "DataGridColumns .NET assembly", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     End Try
                     Exit Do
-ll:
+NextTry:
                 Loop
 
                 dg = txtBox.Parent

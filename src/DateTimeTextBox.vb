@@ -800,8 +800,8 @@ Public Class DateTimeTextBox
                 End If
                 ' CInt(yr / 4) - yr / 4 is zero only when yr divides by 4 exactly, and the same
                 ' holds for 100 and 400. So 2024 and 2000 give 29 days, and 1900 gives 28.
-                Dim tmp As Integer = CInt(IIf(CInt(yr / 4) - yr / 4 = 0 And (CInt(yr / 100) - yr / 100 <> 0 Or CInt(yr / 400) - yr / 400 = 0), 29, 28))
-                If day > tmp Then Return False
+                Dim februaryDays As Integer = CInt(IIf(CInt(yr / 4) - yr / 4 = 0 And (CInt(yr / 100) - yr / 100 <> 0 Or CInt(yr / 400) - yr / 400 = 0), 29, 28))
+                If day > februaryDays Then Return False
             ElseIf mon = 4 Or mon = 6 Or mon = 9 Or mon = 11 Then
                 If day > 30 Then Return False
             Else

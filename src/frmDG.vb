@@ -278,10 +278,10 @@ Partial Public Class frmDG
                         .HeaderForeColor = DGColumnsHeaderForeColor
                         .AlternatingBackColor = DGAlternatingBackColor
                         .RowHeaderWidth = DGRowHeaderWidth
-                        Dim tmpColumnStlye As DataGridColumnStyle
-                        For Each tmpColumnStlye In DGColumns
-                            .GridColumnStyles.Add(tmpColumnStlye)
-                            w = w + tmpColumnStlye.Width
+                        Dim tmpColumnStyle As DataGridColumnStyle
+                        For Each tmpColumnStyle In DGColumns
+                            .GridColumnStyles.Add(tmpColumnStyle)
+                            w = w + tmpColumnStyle.Width
                         Next
                     End With
                     Dim ColumnWidth As Integer = Me.Width - TblStyle.RowHeaderWidth
@@ -394,18 +394,18 @@ Partial Public Class frmDG
 
 #End Region
 
-#Region " BitmapToHex / HexToBitmap "
+#Region " String To Image "
 
     'Convert String to Image
     Private Function StringImage(ByVal ImgStr As String) As Image
-        Dim retbtemp() As Byte
+        Dim imageBytes() As Byte
         ' The image bytes rely on Chr and Encoding.Default using the same code page, so each
         ' character turns back into the byte it was built from. A code page that does not map
         ' every value 0 to 255 one-to-one would corrupt the images.
-        retbtemp = System.Text.Encoding.Default.GetBytes(ImgStr.ToCharArray)
+        imageBytes = System.Text.Encoding.Default.GetBytes(ImgStr.ToCharArray)
         ' GDI+ needs the stream behind Image.FromStream to stay open for the image's lifetime; the
         ' MemoryStream is not disposed here.
-        StringImage = Image.FromStream(New System.IO.MemoryStream(retbtemp))
+        StringImage = Image.FromStream(New System.IO.MemoryStream(imageBytes))
     End Function
 
 #End Region
