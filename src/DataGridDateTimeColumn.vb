@@ -278,6 +278,7 @@ Public Class DataGridDateTimeColumn
                             End Select
                             newValue = DTi
                         Else
+                            ' Only checks that the text converts; on failure the Catch keeps the old value.
                             Activator.CreateInstance(typ)
                             Convert.ChangeType(newValue, typ)
                         End If

@@ -172,6 +172,7 @@ Public Class DataGridNumericColumn
                         ColumnType = DataGridTableStyle.DataGrid.DataSource.Columns(MappingName).DataType
                     End If
                     If Not ColumnType.ToString = "System.String" Then
+                        ' Only checks that the text converts; on failure the Catch keeps the old value.
                         Activator.CreateInstance(ColumnType)
                         Convert.ChangeType(NewValue, ColumnType)
                     End If
